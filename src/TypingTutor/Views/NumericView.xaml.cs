@@ -17,6 +17,7 @@ using TypingTutor.Models;
 using TypingTutor.Properties;
 using TypingTutor.Utils;
 using Application = System.Windows.Application;
+using ContextMenu = System.Windows.Controls.ContextMenu;
 
 namespace TypingTutor.Views {
     /// <summary>

@@ -29,6 +29,8 @@ namespace TypingTutor.Views
             fromLanguageComboBox.SelectedValue = "English";
         }
 
+        public TranslatorView(string fromFile) : this(fromFile, string.Empty) { }
+
         public TranslatorView(string fromFile, string toFile)
         {
             InitializeComponent();
