@@ -860,7 +860,7 @@ namespace TypingTutor.Views
                         AppUtils.GetLocalString("StrDoYouWantRestart", "Do you want to restart") + "?";
                     // A result of None restarts the game; any other result stops it and unchecks
                     // the toggle.
-                    if (MessageView.Show(this, msg, MessageTypes.Question) == MessageBoxResult.None)
+                    if (MessageView.Show(this, msg, MessageTypes.Question) == MessageResults.Yes)
                     {
                         Start();
                     }

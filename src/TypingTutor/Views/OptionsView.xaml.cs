@@ -185,7 +185,7 @@ namespace TypingTutor.Views
                 string message = AppUtils.GetLocalString("StrKeyboardInputLanguagesDiffrent", "Keyboard and Input languages are different");
                 message += Environment.NewLine + AppUtils.GetLocalString("StrSureContinue", "Are you sure you want to continue") + "?";
                 //
-                if (MessageView.Show(this, message, MessageTypes.Question) != MessageBoxResult.None)
+                if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 {
                     return false;
                 }
@@ -880,7 +880,7 @@ namespace TypingTutor.Views
             //
             string message = AppUtils.GetLocalString("StrLogged", "This action will be logged.");
             message += AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + "?";
-            if (MessageView.Show(this, message, MessageTypes.Question) != MessageBoxResult.None)
+            if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 return;
             //
             if (userComboBox.SelectedValue == null)
@@ -925,7 +925,7 @@ namespace TypingTutor.Views
             }
             string message = AppUtils.GetLocalString("StrLogged", "This action will be logged.");
             message += AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + "?";
-            if (MessageView.Show(this, message, MessageTypes.Question) != MessageBoxResult.None)
+            if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 return;
             //
             if (userComboBox.SelectedValue == null)
@@ -1053,7 +1053,7 @@ namespace TypingTutor.Views
                 // Are you sure you want to delete 
                 string message = AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + " " + selectedItem.Name + "?";
                 // MessageBoxResult.None means the user agreed; any other result keeps the file.
-                if (MessageView.Show(this, message, MessageTypes.Question) != MessageBoxResult.None)
+                if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 {
                     return;
                 }
@@ -1078,7 +1078,7 @@ namespace TypingTutor.Views
             {
                 // Are you sure you want to delete Log
                 string message = AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + " " + AppUtils.GetLocalString("StrLog", "Log") + "?";
-                if (MessageView.Show(this, message, MessageTypes.Question) != MessageBoxResult.None)
+                if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 {
                     return;
                 }
@@ -1392,7 +1392,7 @@ namespace TypingTutor.Views
             if (DateTime.Now - _resetStartTime > ts)
             {
                 string message = AppUtils.GetLocalString("StrClearSettings", "Do you want clear all settings to default");
-                if (MessageView.Show(this, message, MessageTypes.Question) == MessageBoxResult.None)
+                if (MessageView.Show(this, message, MessageTypes.Question) == MessageResults.Yes)
                 {
                     FactoryReSet();
                 }

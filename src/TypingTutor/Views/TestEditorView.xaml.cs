@@ -122,9 +122,9 @@ namespace TypingTutor.Views
             s += " " + AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + " English" + " " +
                 AppUtils.GetLocalString("StrWords", "Words") + "?";
 
-            MessageTypes rv = MessageView.Show(this, s, MessageTypes.Question);
+            MessageResults rv = MessageView.Show(this, s, MessageTypes.Question);
 
-            if (rv != MessageTypes.Confirmation)
+            if (rv != MessageResults.Yes)
             {
                 return;
             }

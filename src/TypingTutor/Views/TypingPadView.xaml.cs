@@ -118,7 +118,7 @@ namespace TypingTutor.Views
                 {
                     return false;
                 }
-                if (result == MessageResults.OK)
+                if (result == MessageResults.Yes)
                 {
                     Save();
                 }
@@ -566,7 +566,7 @@ namespace TypingTutor.Views
                         if (!_findRepeat)
                         {
                             MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                            if (res == MessageResults.OK)
+                            if (res == MessageResults.Yes)
                             {
                                 typeTextBox.Select(0, 0);
                                 _findRepeat = true;
@@ -614,7 +614,7 @@ namespace TypingTutor.Views
                         if (!_findRepeat)
                         {
                             MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                            if (res == MessageResults.OK)
+                            if (res == MessageResults.Yes)
                             {
                                 typeTextBox.SelectionStart = 0;
                                 typeTextBox.SelectionLength = 0;
@@ -697,7 +697,7 @@ namespace TypingTutor.Views
                             if (!_findRepeat)
                             {
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                                if (res == MessageResults.OK)
+                                if (res == MessageResults.Yes)
                                 {
                                     typeTextBox.Select(0, 0);
                                     _findRepeat = true;
@@ -723,7 +723,7 @@ namespace TypingTutor.Views
                             if (!_findRepeat)
                             {
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                                if (res == MessageResults.OK)
+                                if (res == MessageResults.Yes)
                                 {
                                     typeTextBox.Select(0, 0);
                                     _findRepeat = true;
@@ -769,7 +769,7 @@ namespace TypingTutor.Views
                             if (!_findRepeat)
                             {
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                                if (res == MessageResults.OK)
+                                if (res == MessageResults.Yes)
                                 {
                                     typeTextBox.Select(0, 0);
                                     _findRepeat = true;
@@ -795,7 +795,7 @@ namespace TypingTutor.Views
                             if (!_findRepeat)
                             {
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
-                                if (res == MessageResults.OK)
+                                if (res == MessageResults.Yes)
                                 {
                                     typeTextBox.Select(0, 0);
                                     _findRepeat = true;

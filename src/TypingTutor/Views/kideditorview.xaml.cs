@@ -137,7 +137,7 @@ public partial class KidEditorView
         string message = AppUtils.GetLocalString("StrAreYouSure", "Are you sure");
         message = message + " " + AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + " English " + AppUtils.GetLocalString("StrWords", "Words") + "?";
         var mRes = MessageView.Show(this, message, MessageTypes.Question);
-        if (mRes != MessageBoxResult.Yes)
+        if (mRes != MessageResults.Yes)
             return;
 
         // Each chapter is judged on its own, so the toast below can appear once for every chapter
