@@ -592,11 +592,11 @@ Partial Public Class form6
         result(wrongcount)
     End Sub
 
-    Private Sub form6_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub form6_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Form4.TabControl1.Show()
     End Sub
 
-    Private Sub Button59_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button59_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button59.Click
         showcontrol()
     End Sub
 

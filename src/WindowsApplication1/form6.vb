@@ -15,7 +15,7 @@ Partial Public Class form6
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
 
     Dim i As Integer
-    Private Sub form6_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub form6_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ResizeFormClass.SubResize(Me, 75.7F, 68.1F)
         Me.Refresh()
         CenterToScreen()

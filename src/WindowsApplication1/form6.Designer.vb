@@ -1,0 +1,906 @@
+Namespace WindowsApplication1
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class form6
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.RichTextBox1 = New System.Windows.Forms.RichTextBox()
+        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.PictureBox1 = New System.Windows.Forms.PictureBox()
+        Me.PictureBox2 = New System.Windows.Forms.PictureBox()
+        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.Label17 = New System.Windows.Forms.Label()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.Button14 = New System.Windows.Forms.Button()
+        Me.Button13 = New System.Windows.Forms.Button()
+        Me.Button12 = New System.Windows.Forms.Button()
+        Me.Button11 = New System.Windows.Forms.Button()
+        Me.Button10 = New System.Windows.Forms.Button()
+        Me.Button2 = New System.Windows.Forms.Button()
+        Me.Button7 = New System.Windows.Forms.Button()
+        Me.Button4 = New System.Windows.Forms.Button()
+        Me.Button3 = New System.Windows.Forms.Button()
+        Me.Button9 = New System.Windows.Forms.Button()
+        Me.Button6 = New System.Windows.Forms.Button()
+        Me.Button5 = New System.Windows.Forms.Button()
+        Me.Button = New System.Windows.Forms.Button()
+        Me.Button16 = New System.Windows.Forms.Button()
+        Me.Button24 = New System.Windows.Forms.Button()
+        Me.Button28 = New System.Windows.Forms.Button()
+        Me.Button27 = New System.Windows.Forms.Button()
+        Me.Button26 = New System.Windows.Forms.Button()
+        Me.Button25 = New System.Windows.Forms.Button()
+        Me.Button23 = New System.Windows.Forms.Button()
+        Me.Button20 = New System.Windows.Forms.Button()
+        Me.Button22 = New System.Windows.Forms.Button()
+        Me.Button21 = New System.Windows.Forms.Button()
+        Me.Button19 = New System.Windows.Forms.Button()
+        Me.Button18 = New System.Windows.Forms.Button()
+        Me.Button17 = New System.Windows.Forms.Button()
+        Me.Button29 = New System.Windows.Forms.Button()
+        Me.Button39 = New System.Windows.Forms.Button()
+        Me.Button31 = New System.Windows.Forms.Button()
+        Me.Button41 = New System.Windows.Forms.Button()
+        Me.Button37 = New System.Windows.Forms.Button()
+        Me.Button34 = New System.Windows.Forms.Button()
+        Me.Button30 = New System.Windows.Forms.Button()
+        Me.Button40 = New System.Windows.Forms.Button()
+        Me.Button33 = New System.Windows.Forms.Button()
+        Me.Button32 = New System.Windows.Forms.Button()
+        Me.Button35 = New System.Windows.Forms.Button()
+        Me.Button43 = New System.Windows.Forms.Button()
+        Me.Button53 = New System.Windows.Forms.Button()
+        Me.Button52 = New System.Windows.Forms.Button()
+        Me.Button51 = New System.Windows.Forms.Button()
+        Me.Button50 = New System.Windows.Forms.Button()
+        Me.Button49 = New System.Windows.Forms.Button()
+        Me.Button48 = New System.Windows.Forms.Button()
+        Me.Button47 = New System.Windows.Forms.Button()
+        Me.Button46 = New System.Windows.Forms.Button()
+        Me.Button45 = New System.Windows.Forms.Button()
+        Me.Button44 = New System.Windows.Forms.Button()
+        Me.Button54 = New System.Windows.Forms.Button()
+        Me.Button58 = New System.Windows.Forms.Button()
+        Me.Button55 = New System.Windows.Forms.Button()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.Button63 = New System.Windows.Forms.Button()
+        Me.Button61 = New System.Windows.Forms.Button()
+        Me.Button60 = New System.Windows.Forms.Button()
+        Me.Button59 = New System.Windows.Forms.Button()
+        Me.Panel1.SuspendLayout()
+        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'Timer1
+        '
+        Me.Timer1.Interval = 1000
+        '
+        'RichTextBox1
+        '
+        Me.RichTextBox1.BackColor = System.Drawing.Color.FromArgb(CType(CType(227, Byte), Integer), CType(CType(236, Byte), Integer), CType(CType(251, Byte), Integer))
+        Me.RichTextBox1.Location = New System.Drawing.Point(20, 10)
+        Me.RichTextBox1.Name = "RichTextBox1"
+        Me.RichTextBox1.ReadOnly = True
+        Me.RichTextBox1.Size = New System.Drawing.Size(1195, 170)
+        Me.RichTextBox1.TabIndex = 0
+        Me.RichTextBox1.Text = ""
+        '
+        'TextBox1
+        '
+        Me.TextBox1.Location = New System.Drawing.Point(20, 700)
+        Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.Size = New System.Drawing.Size(100, 20)
+        Me.TextBox1.TabIndex = 1
+        Me.TextBox1.Visible = False
+        '
+        'PictureBox1
+        '
+        Me.PictureBox1.Location = New System.Drawing.Point(5, 255)
+        Me.PictureBox1.Name = "PictureBox1"
+        Me.PictureBox1.Size = New System.Drawing.Size(120, 340)
+        Me.PictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
+        Me.PictureBox1.TabStop = False
+        '
+        'PictureBox2
+        '
+        Me.PictureBox2.Location = New System.Drawing.Point(1110, 255)
+        Me.PictureBox2.Name = "PictureBox2"
+        Me.PictureBox2.Size = New System.Drawing.Size(120, 340)
+        Me.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
+        Me.PictureBox2.TabStop = False
+        '
+        'Panel1
+        '
+        Me.Panel1.BackColor = System.Drawing.Color.FromArgb(CType(CType(118, Byte), Integer), CType(CType(163, Byte), Integer), CType(CType(238, Byte), Integer))
+        Me.Panel1.Font = New System.Drawing.Font("Kruti Dev 011", 13.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Panel1.Controls.Add(Me.Button1)
+        Me.Panel1.Controls.Add(Me.Button14)
+        Me.Panel1.Controls.Add(Me.Button13)
+        Me.Panel1.Controls.Add(Me.Button12)
+        Me.Panel1.Controls.Add(Me.Button11)
+        Me.Panel1.Controls.Add(Me.Button10)
+        Me.Panel1.Controls.Add(Me.Button2)
+        Me.Panel1.Controls.Add(Me.Button7)
+        Me.Panel1.Controls.Add(Me.Button4)
+        Me.Panel1.Controls.Add(Me.Button3)
+        Me.Panel1.Controls.Add(Me.Button9)
+        Me.Panel1.Controls.Add(Me.Button6)
+        Me.Panel1.Controls.Add(Me.Button5)
+        Me.Panel1.Controls.Add(Me.Button)
+        Me.Panel1.Controls.Add(Me.Button16)
+        Me.Panel1.Controls.Add(Me.Button24)
+        Me.Panel1.Controls.Add(Me.Button28)
+        Me.Panel1.Controls.Add(Me.Button27)
+        Me.Panel1.Controls.Add(Me.Button26)
+        Me.Panel1.Controls.Add(Me.Button25)
+        Me.Panel1.Controls.Add(Me.Button23)
+        Me.Panel1.Controls.Add(Me.Button20)
+        Me.Panel1.Controls.Add(Me.Button22)
+        Me.Panel1.Controls.Add(Me.Button21)
+        Me.Panel1.Controls.Add(Me.Button19)
+        Me.Panel1.Controls.Add(Me.Button18)
+        Me.Panel1.Controls.Add(Me.Button17)
+        Me.Panel1.Controls.Add(Me.Button29)
+        Me.Panel1.Controls.Add(Me.Button39)
+        Me.Panel1.Controls.Add(Me.Button31)
+        Me.Panel1.Controls.Add(Me.Button41)
+        Me.Panel1.Controls.Add(Me.Button37)
+        Me.Panel1.Controls.Add(Me.Button34)
+        Me.Panel1.Controls.Add(Me.Button30)
+        Me.Panel1.Controls.Add(Me.Button40)
+        Me.Panel1.Controls.Add(Me.Button33)
+        Me.Panel1.Controls.Add(Me.Button32)
+        Me.Panel1.Controls.Add(Me.Button35)
+        Me.Panel1.Controls.Add(Me.Button43)
+        Me.Panel1.Controls.Add(Me.Button53)
+        Me.Panel1.Controls.Add(Me.Button52)
+        Me.Panel1.Controls.Add(Me.Button51)
+        Me.Panel1.Controls.Add(Me.Button50)
+        Me.Panel1.Controls.Add(Me.Button49)
+        Me.Panel1.Controls.Add(Me.Button48)
+        Me.Panel1.Controls.Add(Me.Button47)
+        Me.Panel1.Controls.Add(Me.Button46)
+        Me.Panel1.Controls.Add(Me.Button45)
+        Me.Panel1.Controls.Add(Me.Button44)
+        Me.Panel1.Controls.Add(Me.Button54)
+        Me.Panel1.Controls.Add(Me.Button58)
+        Me.Panel1.Controls.Add(Me.Button55)
+        Me.Panel1.Location = New System.Drawing.Point(130, 255)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(975, 340)
+        Me.Panel1.TabIndex = 2
+        '
+        'Label17
+        '
+        Me.Label17.AutoSize = True
+        Me.Label17.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label17.ForeColor = System.Drawing.Color.DarkRed
+        Me.Label17.Location = New System.Drawing.Point(130, 225)
+        Me.Label17.Name = "Label17"
+        Me.Label17.Size = New System.Drawing.Size(0, 18)
+        '
+        'Button1
+        '
+        Me.Button1.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button1.Location = New System.Drawing.Point(5, 5)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(62, 62)
+        Me.Button1.TabStop = False
+        Me.Button1.Text = "   ~      ` "
+        Me.Button1.UseVisualStyleBackColor = False
+        '
+        'Button14
+        '
+        Me.Button14.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button14.Location = New System.Drawing.Point(71, 5)
+        Me.Button14.Name = "Button14"
+        Me.Button14.Size = New System.Drawing.Size(62, 62)
+        Me.Button14.TabStop = False
+        Me.Button14.Text = "   !     1"
+        Me.Button14.UseVisualStyleBackColor = False
+        '
+        'Button13
+        '
+        Me.Button13.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button13.Location = New System.Drawing.Point(137, 5)
+        Me.Button13.Name = "Button13"
+        Me.Button13.Size = New System.Drawing.Size(62, 62)
+        Me.Button13.TabStop = False
+        Me.Button13.Text = "  @    2"
+        Me.Button13.UseVisualStyleBackColor = False
+        '
+        'Button12
+        '
+        Me.Button12.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button12.Location = New System.Drawing.Point(203, 5)
+        Me.Button12.Name = "Button12"
+        Me.Button12.Size = New System.Drawing.Size(62, 62)
+        Me.Button12.TabStop = False
+        Me.Button12.Text = "  #    3"
+        Me.Button12.UseVisualStyleBackColor = False
+        '
+        'Button11
+        '
+        Me.Button11.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button11.Location = New System.Drawing.Point(269, 5)
+        Me.Button11.Name = "Button11"
+        Me.Button11.Size = New System.Drawing.Size(62, 62)
+        Me.Button11.TabStop = False
+        Me.Button11.Text = "  $    4"
+        Me.Button11.UseVisualStyleBackColor = False
+        '
+        'Button10
+        '
+        Me.Button10.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button10.Location = New System.Drawing.Point(335, 5)
+        Me.Button10.Name = "Button10"
+        Me.Button10.Size = New System.Drawing.Size(62, 62)
+        Me.Button10.TabStop = False
+        Me.Button10.Text = "  %     5"
+        Me.Button10.UseVisualStyleBackColor = False
+        '
+        'Button2
+        '
+        Me.Button2.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button2.Location = New System.Drawing.Point(401, 5)
+        Me.Button2.Name = "Button2"
+        Me.Button2.Size = New System.Drawing.Size(62, 62)
+        Me.Button2.TabStop = False
+        Me.Button2.Text = "  ^     6"
+        Me.Button2.UseVisualStyleBackColor = False
+        '
+        'Button7
+        '
+        Me.Button7.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button7.Location = New System.Drawing.Point(467, 5)
+        Me.Button7.Name = "Button7"
+        Me.Button7.Size = New System.Drawing.Size(62, 62)
+        Me.Button7.TabStop = False
+        Me.Button7.Text = " &&   7"
+        Me.Button7.UseVisualStyleBackColor = False
+        '
+        'Button4
+        '
+        Me.Button4.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button4.Location = New System.Drawing.Point(533, 5)
+        Me.Button4.Name = "Button4"
+        Me.Button4.Size = New System.Drawing.Size(62, 62)
+        Me.Button4.TabStop = False
+        Me.Button4.Text = " *   8"
+        Me.Button4.UseVisualStyleBackColor = False
+        '
+        'Button3
+        '
+        Me.Button3.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button3.Location = New System.Drawing.Point(599, 5)
+        Me.Button3.Name = "Button3"
+        Me.Button3.Size = New System.Drawing.Size(62, 62)
+        Me.Button3.TabStop = False
+        Me.Button3.Text = " (   9"
+        Me.Button3.UseVisualStyleBackColor = False
+        '
+        'Button9
+        '
+        Me.Button9.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button9.Location = New System.Drawing.Point(665, 5)
+        Me.Button9.Name = "Button9"
+        Me.Button9.Size = New System.Drawing.Size(62, 62)
+        Me.Button9.TabStop = False
+        Me.Button9.Text = "  )   0"
+        Me.Button9.UseVisualStyleBackColor = False
+        '
+        'Button6
+        '
+        Me.Button6.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button6.Location = New System.Drawing.Point(731, 5)
+        Me.Button6.Name = "Button6"
+        Me.Button6.Size = New System.Drawing.Size(62, 62)
+        Me.Button6.TabStop = False
+        Me.Button6.Text = " _   -"
+        Me.Button6.UseVisualStyleBackColor = False
+        '
+        'Button5
+        '
+        Me.Button5.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button5.Location = New System.Drawing.Point(797, 5)
+        Me.Button5.Name = "Button5"
+        Me.Button5.Size = New System.Drawing.Size(62, 62)
+        Me.Button5.TabStop = False
+        Me.Button5.Text = "  +   ="
+        Me.Button5.UseVisualStyleBackColor = False
+        '
+        'Button
+        '
+        Me.Button.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button.Location = New System.Drawing.Point(863, 5)
+        Me.Button.Name = "Button"
+        Me.Button.Size = New System.Drawing.Size(110, 62)
+        Me.Button.TabStop = False
+        Me.Button.Text = "Backspace"
+        Me.Button.UseVisualStyleBackColor = False
+        '
+        'Button16
+        '
+        Me.Button16.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button16.Location = New System.Drawing.Point(40, 71)
+        Me.Button16.Name = "Button16"
+        Me.Button16.Size = New System.Drawing.Size(62, 62)
+        Me.Button16.TabStop = False
+        Me.Button16.Text = "  Q     q"
+        Me.Button16.UseVisualStyleBackColor = False
+        '
+        'Button24
+        '
+        Me.Button24.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button24.Location = New System.Drawing.Point(106, 71)
+        Me.Button24.Name = "Button24"
+        Me.Button24.Size = New System.Drawing.Size(62, 62)
+        Me.Button24.TabStop = False
+        Me.Button24.Text = " W w"
+        Me.Button24.UseVisualStyleBackColor = False
+        '
+        'Button28
+        '
+        Me.Button28.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button28.Location = New System.Drawing.Point(172, 71)
+        Me.Button28.Name = "Button28"
+        Me.Button28.Size = New System.Drawing.Size(62, 62)
+        Me.Button28.TabStop = False
+        Me.Button28.Text = "  E     e"
+        Me.Button28.UseVisualStyleBackColor = False
+        '
+        'Button27
+        '
+        Me.Button27.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button27.Location = New System.Drawing.Point(238, 71)
+        Me.Button27.Name = "Button27"
+        Me.Button27.Size = New System.Drawing.Size(62, 62)
+        Me.Button27.TabStop = False
+        Me.Button27.Text = "  R     r"
+        Me.Button27.UseVisualStyleBackColor = False
+        '
+        'Button26
+        '
+        Me.Button26.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button26.Location = New System.Drawing.Point(304, 71)
+        Me.Button26.Name = "Button26"
+        Me.Button26.Size = New System.Drawing.Size(62, 62)
+        Me.Button26.TabStop = False
+        Me.Button26.Text = " T   t"
+        Me.Button26.UseVisualStyleBackColor = False
+        '
+        'Button25
+        '
+        Me.Button25.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button25.Location = New System.Drawing.Point(370, 71)
+        Me.Button25.Name = "Button25"
+        Me.Button25.Size = New System.Drawing.Size(62, 62)
+        Me.Button25.TabStop = False
+        Me.Button25.Text = " Y   y"
+        Me.Button25.UseVisualStyleBackColor = False
+        '
+        'Button23
+        '
+        Me.Button23.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button23.Location = New System.Drawing.Point(436, 71)
+        Me.Button23.Name = "Button23"
+        Me.Button23.Size = New System.Drawing.Size(62, 62)
+        Me.Button23.TabStop = False
+        Me.Button23.Text = " U   u"
+        Me.Button23.UseVisualStyleBackColor = False
+        '
+        'Button20
+        '
+        Me.Button20.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button20.Location = New System.Drawing.Point(502, 71)
+        Me.Button20.Name = "Button20"
+        Me.Button20.Size = New System.Drawing.Size(62, 62)
+        Me.Button20.TabStop = False
+        Me.Button20.Text = " I   i"
+        Me.Button20.UseVisualStyleBackColor = False
+        '
+        'Button22
+        '
+        Me.Button22.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button22.Location = New System.Drawing.Point(568, 71)
+        Me.Button22.Name = "Button22"
+        Me.Button22.Size = New System.Drawing.Size(62, 62)
+        Me.Button22.TabStop = False
+        Me.Button22.Text = "  O     o"
+        Me.Button22.UseVisualStyleBackColor = False
+        '
+        'Button21
+        '
+        Me.Button21.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button21.Location = New System.Drawing.Point(634, 71)
+        Me.Button21.Name = "Button21"
+        Me.Button21.Size = New System.Drawing.Size(62, 62)
+        Me.Button21.TabStop = False
+        Me.Button21.Text = "  P     p"
+        Me.Button21.UseVisualStyleBackColor = False
+        '
+        'Button19
+        '
+        Me.Button19.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button19.Location = New System.Drawing.Point(700, 71)
+        Me.Button19.Name = "Button19"
+        Me.Button19.Size = New System.Drawing.Size(62, 62)
+        Me.Button19.TabStop = False
+        Me.Button19.Text = " {   ["
+        Me.Button19.UseVisualStyleBackColor = False
+        '
+        'Button18
+        '
+        Me.Button18.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button18.Location = New System.Drawing.Point(766, 71)
+        Me.Button18.Name = "Button18"
+        Me.Button18.Size = New System.Drawing.Size(62, 62)
+        Me.Button18.TabStop = False
+        Me.Button18.Text = "  }     ]"
+        Me.Button18.UseVisualStyleBackColor = False
+        '
+        'Button17
+        '
+        Me.Button17.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button17.Location = New System.Drawing.Point(832, 71)
+        Me.Button17.Name = "Button17"
+        Me.Button17.Size = New System.Drawing.Size(62, 62)
+        Me.Button17.TabStop = False
+        Me.Button17.Text = " |   \"
+        Me.Button17.UseVisualStyleBackColor = False
+        '
+        'Button29
+        '
+        Me.Button29.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button29.Location = New System.Drawing.Point(60, 137)
+        Me.Button29.Name = "Button29"
+        Me.Button29.Size = New System.Drawing.Size(62, 62)
+        Me.Button29.TabStop = False
+        Me.Button29.Text = " A    a"
+        Me.Button29.UseVisualStyleBackColor = False
+        '
+        'Button39
+        '
+        Me.Button39.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button39.Location = New System.Drawing.Point(126, 137)
+        Me.Button39.Name = "Button39"
+        Me.Button39.Size = New System.Drawing.Size(62, 62)
+        Me.Button39.TabStop = False
+        Me.Button39.Text = "   S      s"
+        Me.Button39.UseVisualStyleBackColor = False
+        '
+        'Button31
+        '
+        Me.Button31.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button31.Location = New System.Drawing.Point(192, 137)
+        Me.Button31.Name = "Button31"
+        Me.Button31.Size = New System.Drawing.Size(62, 62)
+        Me.Button31.TabStop = False
+        Me.Button31.Text = " D   d"
+        Me.Button31.UseVisualStyleBackColor = False
+        '
+        'Button41
+        '
+        Me.Button41.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button41.Location = New System.Drawing.Point(258, 137)
+        Me.Button41.Name = "Button41"
+        Me.Button41.Size = New System.Drawing.Size(62, 62)
+        Me.Button41.TabStop = False
+        Me.Button41.Text = "  F     f"
+        Me.Button41.UseVisualStyleBackColor = False
+        '
+        'Button37
+        '
+        Me.Button37.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button37.Location = New System.Drawing.Point(324, 137)
+        Me.Button37.Name = "Button37"
+        Me.Button37.Size = New System.Drawing.Size(62, 62)
+        Me.Button37.TabStop = False
+        Me.Button37.Text = " G   g"
+        Me.Button37.UseVisualStyleBackColor = False
+        '
+        'Button34
+        '
+        Me.Button34.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button34.Location = New System.Drawing.Point(390, 137)
+        Me.Button34.Name = "Button34"
+        Me.Button34.Size = New System.Drawing.Size(62, 62)
+        Me.Button34.TabStop = False
+        Me.Button34.Text = "  H     h"
+        Me.Button34.UseVisualStyleBackColor = False
+        '
+        'Button30
+        '
+        Me.Button30.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button30.Location = New System.Drawing.Point(456, 137)
+        Me.Button30.Name = "Button30"
+        Me.Button30.Size = New System.Drawing.Size(62, 62)
+        Me.Button30.TabStop = False
+        Me.Button30.Text = "  J     j"
+        Me.Button30.UseVisualStyleBackColor = False
+        '
+        'Button40
+        '
+        Me.Button40.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button40.Location = New System.Drawing.Point(522, 137)
+        Me.Button40.Name = "Button40"
+        Me.Button40.Size = New System.Drawing.Size(62, 62)
+        Me.Button40.TabStop = False
+        Me.Button40.Text = "  K     k"
+        Me.Button40.UseVisualStyleBackColor = False
+        '
+        'Button33
+        '
+        Me.Button33.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button33.Location = New System.Drawing.Point(588, 137)
+        Me.Button33.Name = "Button33"
+        Me.Button33.Size = New System.Drawing.Size(62, 62)
+        Me.Button33.TabStop = False
+        Me.Button33.Text = "  L     l"
+        Me.Button33.UseVisualStyleBackColor = False
+        '
+        'Button32
+        '
+        Me.Button32.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button32.Location = New System.Drawing.Point(654, 137)
+        Me.Button32.Name = "Button32"
+        Me.Button32.Size = New System.Drawing.Size(62, 62)
+        Me.Button32.TabStop = False
+        Me.Button32.Text = "  :    ;"
+        Me.Button32.UseVisualStyleBackColor = False
+        '
+        'Button35
+        '
+        Me.Button35.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button35.Location = New System.Drawing.Point(720, 137)
+        Me.Button35.Name = "Button35"
+        Me.Button35.Size = New System.Drawing.Size(62, 62)
+        Me.Button35.TabStop = False
+        Me.Button35.Text = "  """ + "     " + "'"
+        Me.Button35.UseVisualStyleBackColor = False
+        '
+        'Button43
+        '
+        Me.Button43.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button43.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button43.Location = New System.Drawing.Point(5, 203)
+        Me.Button43.Name = "Button43"
+        Me.Button43.Size = New System.Drawing.Size(120, 62)
+        Me.Button43.TabStop = False
+        Me.Button43.Text = "Shift"
+        Me.Button43.UseVisualStyleBackColor = False
+        '
+        'Button53
+        '
+        Me.Button53.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button53.Location = New System.Drawing.Point(130, 203)
+        Me.Button53.Name = "Button53"
+        Me.Button53.Size = New System.Drawing.Size(62, 62)
+        Me.Button53.TabStop = False
+        Me.Button53.Text = " Z    z"
+        Me.Button53.UseVisualStyleBackColor = False
+        '
+        'Button52
+        '
+        Me.Button52.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button52.Location = New System.Drawing.Point(196, 203)
+        Me.Button52.Name = "Button52"
+        Me.Button52.Size = New System.Drawing.Size(62, 62)
+        Me.Button52.TabStop = False
+        Me.Button52.Text = " X   x"
+        Me.Button52.UseVisualStyleBackColor = False
+        '
+        'Button51
+        '
+        Me.Button51.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button51.Location = New System.Drawing.Point(262, 203)
+        Me.Button51.Name = "Button51"
+        Me.Button51.Size = New System.Drawing.Size(62, 62)
+        Me.Button51.TabStop = False
+        Me.Button51.Text = "  C     c"
+        Me.Button51.UseVisualStyleBackColor = False
+        '
+        'Button50
+        '
+        Me.Button50.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button50.Location = New System.Drawing.Point(328, 203)
+        Me.Button50.Name = "Button50"
+        Me.Button50.Size = New System.Drawing.Size(62, 62)
+        Me.Button50.TabStop = False
+        Me.Button50.Text = "  V    v"
+        Me.Button50.UseVisualStyleBackColor = False
+        '
+        'Button49
+        '
+        Me.Button49.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button49.Location = New System.Drawing.Point(394, 203)
+        Me.Button49.Name = "Button49"
+        Me.Button49.Size = New System.Drawing.Size(62, 62)
+        Me.Button49.TabStop = False
+        Me.Button49.Text = "  B    b"
+        Me.Button49.UseVisualStyleBackColor = False
+        '
+        'Button48
+        '
+        Me.Button48.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button48.Location = New System.Drawing.Point(460, 203)
+        Me.Button48.Name = "Button48"
+        Me.Button48.Size = New System.Drawing.Size(62, 62)
+        Me.Button48.TabStop = False
+        Me.Button48.Text = "  N    n"
+        Me.Button48.UseVisualStyleBackColor = False
+        '
+        'Button47
+        '
+        Me.Button47.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button47.Location = New System.Drawing.Point(526, 203)
+        Me.Button47.Name = "Button47"
+        Me.Button47.Size = New System.Drawing.Size(62, 62)
+        Me.Button47.TabStop = False
+        Me.Button47.Text = "  M    m"
+        Me.Button47.UseVisualStyleBackColor = False
+        '
+        'Button46
+        '
+        Me.Button46.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button46.Location = New System.Drawing.Point(592, 203)
+        Me.Button46.Name = "Button46"
+        Me.Button46.Size = New System.Drawing.Size(62, 62)
+        Me.Button46.TabStop = False
+        Me.Button46.Text = "  <    ,"
+        Me.Button46.UseVisualStyleBackColor = False
+        '
+        'Button45
+        '
+        Me.Button45.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button45.Location = New System.Drawing.Point(658, 203)
+        Me.Button45.Name = "Button45"
+        Me.Button45.Size = New System.Drawing.Size(62, 62)
+        Me.Button45.TabStop = False
+        Me.Button45.Text = "  >    ."
+        Me.Button45.UseVisualStyleBackColor = False
+        '
+        'Button44
+        '
+        Me.Button44.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button44.Location = New System.Drawing.Point(724, 203)
+        Me.Button44.Name = "Button44"
+        Me.Button44.Size = New System.Drawing.Size(62, 62)
+        Me.Button44.TabStop = False
+        Me.Button44.Text = "  ?     /"
+        Me.Button44.UseVisualStyleBackColor = False
+        '
+        'Button54
+        '
+        Me.Button54.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button54.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button54.Location = New System.Drawing.Point(790, 203)
+        Me.Button54.Name = "Button54"
+        Me.Button54.Size = New System.Drawing.Size(150, 62)
+        Me.Button54.TabStop = False
+        Me.Button54.Text = "Shift"
+        Me.Button54.UseVisualStyleBackColor = False
+        '
+        'Button58
+        '
+        Me.Button58.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button58.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button58.Location = New System.Drawing.Point(130, 269)
+        Me.Button58.Name = "Button58"
+        Me.Button58.Size = New System.Drawing.Size(100, 62)
+        Me.Button58.TabStop = False
+        Me.Button58.Text = "Alt"
+        Me.Button58.UseVisualStyleBackColor = False
+        '
+        'Button55
+        '
+        Me.Button55.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button55.Location = New System.Drawing.Point(236, 269)
+        Me.Button55.Name = "Button55"
+        Me.Button55.Size = New System.Drawing.Size(460, 62)
+        Me.Button55.TabStop = False
+        Me.Button55.Text = ""
+        Me.Button55.UseVisualStyleBackColor = False
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label2.ForeColor = System.Drawing.Color.White
+        Me.Label2.Location = New System.Drawing.Point(20, 192)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Text = "Time"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.ForeColor = System.Drawing.Color.White
+        Me.Label1.Location = New System.Drawing.Point(75, 192)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Text = "00"
+        '
+        'Label8
+        '
+        Me.Label8.AutoSize = True
+        Me.Label8.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label8.ForeColor = System.Drawing.Color.White
+        Me.Label8.Location = New System.Drawing.Point(115, 192)
+        Me.Label8.Name = "Label8"
+        Me.Label8.Text = "00"
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label4.ForeColor = System.Drawing.Color.White
+        Me.Label4.Location = New System.Drawing.Point(200, 192)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Text = "Gross speed (wpm)"
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.ForeColor = System.Drawing.Color.White
+        Me.Label3.Location = New System.Drawing.Point(390, 192)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Text = "0"
+        '
+        'Label6
+        '
+        Me.Label6.AutoSize = True
+        Me.Label6.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label6.ForeColor = System.Drawing.Color.White
+        Me.Label6.Location = New System.Drawing.Point(470, 192)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Text = "Net speed (wpm)"
+        '
+        'Label5
+        '
+        Me.Label5.AutoSize = True
+        Me.Label5.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label5.ForeColor = System.Drawing.Color.White
+        Me.Label5.Location = New System.Drawing.Point(640, 192)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Text = "0"
+        '
+        'Label9
+        '
+        Me.Label9.AutoSize = True
+        Me.Label9.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label9.ForeColor = System.Drawing.Color.White
+        Me.Label9.Location = New System.Drawing.Point(720, 192)
+        Me.Label9.Name = "Label9"
+        Me.Label9.Text = "Accuracy (%)"
+        '
+        'Label7
+        '
+        Me.Label7.AutoSize = True
+        Me.Label7.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label7.ForeColor = System.Drawing.Color.White
+        Me.Label7.Location = New System.Drawing.Point(860, 192)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Text = "0"
+        '
+        'Button63
+        '
+        Me.Button63.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button63.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button63.Location = New System.Drawing.Point(130, 610)
+        Me.Button63.Name = "Button63"
+        Me.Button63.Size = New System.Drawing.Size(200, 40)
+        Me.Button63.TabStop = False
+        Me.Button63.Text = "Enable backspace"
+        Me.Button63.UseVisualStyleBackColor = False
+        '
+        'Button61
+        '
+        Me.Button61.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button61.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button61.Location = New System.Drawing.Point(345, 610)
+        Me.Button61.Name = "Button61"
+        Me.Button61.Size = New System.Drawing.Size(120, 40)
+        Me.Button61.TabStop = False
+        Me.Button61.Text = "Stop"
+        Me.Button61.UseVisualStyleBackColor = False
+        '
+        'Button60
+        '
+        Me.Button60.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button60.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button60.Location = New System.Drawing.Point(480, 610)
+        Me.Button60.Name = "Button60"
+        Me.Button60.Size = New System.Drawing.Size(120, 40)
+        Me.Button60.TabStop = False
+        Me.Button60.Text = "Close"
+        Me.Button60.UseVisualStyleBackColor = False
+        '
+        'Button59
+        '
+        Me.Button59.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button59.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button59.Location = New System.Drawing.Point(615, 610)
+        Me.Button59.Name = "Button59"
+        Me.Button59.Size = New System.Drawing.Size(220, 40)
+        Me.Button59.TabStop = False
+        Me.Button59.Text = "Show / hide keyboard"
+        Me.Button59.UseVisualStyleBackColor = False
+        '
+        'form6
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(118, Byte), Integer), CType(CType(163, Byte), Integer), CType(CType(238, Byte), Integer))
+        Me.ClientSize = New System.Drawing.Size(1235, 746)
+        Me.Controls.Add(Me.RichTextBox1)
+        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.Label17)
+        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.PictureBox1)
+        Me.Controls.Add(Me.PictureBox2)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.Label8)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.Label6)
+        Me.Controls.Add(Me.Label5)
+        Me.Controls.Add(Me.Label9)
+        Me.Controls.Add(Me.Label7)
+        Me.Controls.Add(Me.Button63)
+        Me.Controls.Add(Me.Button61)
+        Me.Controls.Add(Me.Button60)
+        Me.Controls.Add(Me.Button59)
+        Me.Name = "form6"
+        Me.Text = "Hindi Typing Practice"
+        Me.Panel1.ResumeLayout(False)
+        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents Button43 As System.Windows.Forms.Button
+    Friend WithEvents Button54 As System.Windows.Forms.Button
+    Friend WithEvents Button58 As System.Windows.Forms.Button
+    Friend WithEvents Button59 As System.Windows.Forms.Button
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+
+End Class
+End Namespace
