@@ -137,6 +137,9 @@ namespace TypingTutor.Views
                 typeTextBox.KeyUp += TypeTextBox_KeyUp;
                 typeTextBox.KeyDown += TypeTextBox_KeyDown;
                 practiceTextBox.KeyDown += PracticeTextBox_KeyDown;
+                typeTextBox.KeyPress += TypeTextBox_KeyPress;
+                typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+                typeTextBox.GotFocus += TypeTextBox_GotFocus;
                 FocusTextBox();
             }
             catch (Exception ex)

@@ -69,6 +69,10 @@ namespace TypingTutor.Views
                 //To set timer
                 _examTimer.Interval = TimeSpan.FromMilliseconds(40);
                 _examTimer.Tick += new EventHandler(ExamTimer_Tick);
+                typeTextBox.KeyPress += TypeTextBox_KeyPress;
+                typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+                typeTextBox.GotFocus += TypeTextBox_GotFocus;
+                practiceTextBox.TextChanged += PracticeTextBox_TextChanged;
 
                 //To set tab items height
                 detailsTabItem.Height = 0;

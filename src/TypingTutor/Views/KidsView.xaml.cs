@@ -94,6 +94,10 @@ namespace TypingTutor.Views
             this.typeTextBox.KeyDown += TypeTextBox_KeyDown;
             this.typeTextBox.KeyUp += TypeTextBox_KeyUp;
             this.practiceTextBox.KeyDown += PracticeTextBox_KeyDown;
+            this.typeTextBox.KeyPress += TypeTextBox_KeyPress;
+            this.typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+            this.typeTextBox.GotFocus += TypeTextBox_GotFocus;
+            this.practiceTextBox.TextChanged += PracticeTextBox_TextChanged;
             this.typeTextBox.Focus();
         }
 
@@ -184,6 +188,7 @@ namespace TypingTutor.Views
             _stayOnError = Settings.Default.KidsErrorStay;
             _runTimeMeasures = Settings.Default.KidsRuntimeMeasures;
             this.keyBoard.FingersPreviewType = AppUtils.ParseEnum<FingerPreviewTypes>(Settings.Default.KidsFingerPreviewType, FingerPreviewTypes.Default);
+            this.keyBoard.KeyHighlight = Settings.Default.KidsKeyPreview;
             this.keyBoard.ShowKeyColors = Settings.Default.KidsKeyboardColors;
             this.keyBoard.ShowFingerLineColors = Settings.Default.KidsKeyboardFingerLines;
             _hands = Settings.Default.KidsHands;

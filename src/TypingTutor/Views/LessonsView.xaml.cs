@@ -93,6 +93,11 @@ namespace TypingTutor.Views
             typeTextBox.KeyDown += new System.Windows.Forms.KeyEventHandler(TypeTextBox_KeyDown);
             typeTextBox.KeyUp += new System.Windows.Forms.KeyEventHandler(TypeTextBox_KeyUp);
             practiceTextBox.KeyDown += new System.Windows.Forms.KeyEventHandler(PracticeTextBox_KeyDown);
+            typeTextBox.KeyPress += TypeTextBox_KeyPress;
+            typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+            typeTextBox.GotFocus += TypeTextBox_GotFocus;
+            typeTextBox.IsVisibleChanged += TypeTextBox_IsVisibleChanged;
+            practiceTextBox.TextChanged += PracticeTextBox_TextChanged;
 
             // Lessons are loaded last, after the keyboard, settings and key handlers are ready for
             // the first lesson.
@@ -207,6 +212,7 @@ namespace TypingTutor.Views
 
             // An unknown preview type name falls back to the Default preview.
             keyBoard.FingersPreviewType = AppUtils.ParseEnum<KeyboardControl.FingerPreviewTypes>(Settings.Default.LessonFingerPreviewType, KeyboardControl.FingerPreviewTypes.Default);
+            keyBoard.KeyHighlight = Settings.Default.LessonKeyPreview;
             keyBoard.ShowKeyColors = Settings.Default.LessonKeyboardColors;
             keyBoard.ShowFingerLineColors = Settings.Default.LessonKeyboardFingerLines;
 

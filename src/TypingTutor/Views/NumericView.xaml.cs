@@ -96,6 +96,10 @@ namespace TypingTutor.Views {
             typeTextBox.KeyDown += new System.Windows.Forms.KeyEventHandler(TypeTextBox_KeyDown);
             typeTextBox.KeyUp += new System.Windows.Forms.KeyEventHandler(TypeTextBox_KeyUp);
             practiceTextBox.KeyDown += new System.Windows.Forms.KeyEventHandler(PracticeTextBox_KeyDown);
+            typeTextBox.KeyPress += TypeTextBox_KeyPress;
+            typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+            typeTextBox.GotFocus += TypeTextBox_GotFocus;
+            practiceTextBox.TextChanged += PracticeTextBox_TextChanged;
             typeTextBox.Focus();
         }
 
@@ -161,7 +165,8 @@ namespace TypingTutor.Views {
             _speak = Settings.Default.NumericSpeech;
             _repeatCount = Settings.Default.NumericRepeatCount;
             _moveNext = Settings.Default.NumericMoveNext;
-            _runTimeMeasures = Settings.Default.PracticeRuntimeMeasures;
+            _runTimeMeasures = Settings.Default.NumericRuntimeMeasures;
+            _stayOnError = Settings.Default.NumericErrorStay;
             practiceTextBox.ReadOnly = !Settings.Default.NumericTextEditable;
         }
 

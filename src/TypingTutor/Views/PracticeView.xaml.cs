@@ -127,6 +127,10 @@ namespace TypingTutor.Views
                 typeTextBox.KeyDown += TypeTextBox_KeyDown;
                 typeTextBox.KeyUp += TypeTextBox_KeyUp;
                 practiceTextBox.KeyDown += PracticeTextBox_KeyDown;
+                typeTextBox.KeyPress += TypeTextBox_KeyPress;
+                typeTextBox.SelectionChanged += TypeTextBox_SelectionChanged;
+                typeTextBox.GotFocus += TypeTextBox_GotFocus;
+                practiceTextBox.TextChanged += PracticeTextBox_TextChanged;
 
                 // Focus goes to the typing box so the first key pressed is checked against the
                 // lesson.
