@@ -22,6 +22,9 @@ namespace TypingTutor.Models
             SetXml(xmlNode);
         }
 
+        // The folder of the course that holds the lesson files; TestLesson keeps its own.
+        protected virtual string Folder => "Practices";
+
         public ObservableCollection<string> Chapters
         {
             get => _chapters;
@@ -95,7 +98,7 @@ namespace TypingTutor.Models
         public void Load(string coursePath)
         {
             // The name is trimmed here, matching the file name Save writes.
-            var cPath = Path.Combine(coursePath, "Practices", LessonName.Trim() + ".lesson");
+            var cPath = Path.Combine(coursePath, Folder, LessonName.Trim() + ".lesson");
             if (!File.Exists(cPath))
                 return;
 
@@ -121,7 +124,7 @@ namespace TypingTutor.Models
         /// </summary>
         public void Save(string coursePath)
         {
-            var cPath = Path.Combine(coursePath, "Practices");
+            var cPath = Path.Combine(coursePath, Folder);
             if (!Directory.Exists(cPath))
                 Directory.CreateDirectory(cPath);
 

@@ -1,0 +1,8 @@
+namespace TypingTutor.Utils
+{
+    public enum UserTypes
+    {
+        System,
+        User
+    }
+}
