@@ -137,6 +137,7 @@ namespace TypingTutor.Views
 
             gamessComboBx.SelectionChanged += GameComboBx_SelectionChanged;
             lessonsComboBx.SelectionChanged += LessonsComboBx_SelectionChanged;
+            gameControl.GameEvent += GameControl_GameEvent;
             InitializeShortcutKeys();
             FocusTextBox();
         }

@@ -105,6 +105,12 @@ namespace TypingTutor.Views
                 // the return.
                 _carriageReturnTimer.Interval = TimeSpan.FromMilliseconds(1);
                 _carriageReturnTimer.Tick += CarriageReturnTimer_Tick;
+                paperTextBox.Typed += PaperTextBox_Typed;
+                paperTextBox.SelectionChanged += PaperTextBox_SelectionChanged;
+                upKey.Click += RollUpButton_Click;
+                downKey.Click += RollDownButton_Click;
+                leftKey.Click += RollLeftButton_Click;
+                rightKey.Click += RollRightButton_Click;
                 // The paper must be loaded before SetPosition, which reads the caret rectangle and
                 // character size from it.
                 InitializePaper();
