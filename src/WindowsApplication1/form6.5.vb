@@ -240,7 +240,7 @@ Partial Public Class form6
         Dim typedText As New String(typedChar)
 
         ' Below 5 stored keys no label is updated, so the labels keep their previous values.
-        If typedText.Length < 5 Then
+        If typedText.Length < 5 Or inc = 0 Then
             result2 = 1
         Else
             result2 = typedText.Length / 5 / (inc / 60)
@@ -254,7 +254,7 @@ Partial Public Class form6
             Else
                 Label5.Text = result3
             End If
-            result1 = result3 / result2 * 100
+            result1 = (typedText.Length - wrongcount) / typedText.Length * 100
             If result1 < 0 Then
                 Label7.Text = 0
             Else : Label7.Text = result1
@@ -558,6 +558,7 @@ Partial Public Class form6
         End If
         ' After second 59, the minutes label is incremented and k restarts from l.
         If (k > 59) Then
+            Label8.Text = "00"
 
             ' Label1.Text is converted to a number for the comparison and the addition. For
             ' example, "00" becomes "01".

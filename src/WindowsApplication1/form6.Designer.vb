@@ -108,6 +108,7 @@ Partial Class form6
         'RichTextBox1
         '
         Me.RichTextBox1.BackColor = System.Drawing.Color.FromArgb(CType(CType(227, Byte), Integer), CType(CType(236, Byte), Integer), CType(CType(251, Byte), Integer))
+        Me.RichTextBox1.HideSelection = False
         Me.RichTextBox1.Location = New System.Drawing.Point(20, 10)
         Me.RichTextBox1.Name = "RichTextBox1"
         Me.RichTextBox1.ReadOnly = True
