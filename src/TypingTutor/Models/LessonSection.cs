@@ -128,9 +128,29 @@ namespace TypingTutor.Models
     }
 
     /// <summary>
+    /// A section of chapter lessons: a lesson is kept when its file holds a chapter.
+    /// </summary>
+    public abstract class ChaptersSection<T> : LessonSection<T> where T : PracticeLesson, new()
+    {
+        protected override T LoadLesson(XmlNode lessonNode, string dirPath)
+        {
+            var lesson = new T();
+            lesson.SetXml(lessonNode);
+            lesson.Load(dirPath);
+            return lesson.Chapters.Count > 0 ? lesson : null;
+        }
+
+        protected override XmlElement SaveLesson(T lesson, XmlDocument document, string coursePath)
+        {
+            lesson.Save(coursePath);
+            return lesson.GetXml(document);
+        }
+    }
+
+    /// <summary>
     /// The Practices section: Practices.section and the chapter files of the Practices folder.
     /// </summary>
-    public class PracticesSection : LessonSection<PracticeLesson>
+    public class PracticesSection : ChaptersSection<PracticeLesson>
     {
         public PracticesSection()
         {
@@ -142,25 +162,12 @@ namespace TypingTutor.Models
         }
 
         protected override string Name => "Practices";
-
-        protected override PracticeLesson LoadLesson(XmlNode lessonNode, string dirPath)
-        {
-            var lesson = new PracticeLesson(lessonNode);
-            lesson.Load(dirPath);
-            return lesson.Chapters.Count > 0 ? lesson : null;
-        }
-
-        protected override XmlElement SaveLesson(PracticeLesson lesson, XmlDocument document, string coursePath)
-        {
-            lesson.Save(coursePath);
-            return lesson.GetXml(document);
-        }
     }
 
     /// <summary>
     /// The Tests section: Tests.section and the passage files of the Tests folder.
     /// </summary>
-    public class TestsSection : LessonSection<TestLesson>
+    public class TestsSection : ChaptersSection<TestLesson>
     {
         public TestsSection()
         {
@@ -172,18 +179,5 @@ namespace TypingTutor.Models
         }
 
         protected override string Name => "Tests";
-
-        protected override TestLesson LoadLesson(XmlNode lessonNode, string dirPath)
-        {
-            var lesson = new TestLesson(lessonNode);
-            lesson.Load(dirPath);
-            return lesson.Chapters.Count > 0 ? lesson : null;
-        }
-
-        protected override XmlElement SaveLesson(TestLesson lesson, XmlDocument document, string coursePath)
-        {
-            lesson.Save(coursePath);
-            return lesson.GetXml(document);
-        }
     }
 }
