@@ -108,12 +108,12 @@ namespace TypingTutor.Views
       s += " " + AppUtils.GetLocalString("StrDeleteItem",
         "Are you sure you want to delete") + " English " + AppUtils.GetLocalString("StrWords", "Words") + "?";
 
-      // Any answer other than 0 cancels.
-      if (MessageView.Show(this, s, MessageTypes.Question) != 0)
+      // Any answer other than Yes cancels.
+      if (MessageView.Show(this, s, MessageTypes.Question) != MessageResults.Yes)
         return;
 
-      // Rewrites the lesson's stored text, not the text box.
-      this._lesson.LessonText = RemoveEnglishText(this._lesson.LessonText);
+      // Rewrites the text box, which Add stores in the lesson.
+      this.textTextBox.Text = RemoveEnglishText(this.textTextBox.Text);
       Toast.Show(AppUtils.GetLocalString("StrDone", "Done"), false);
       }//end RemoveEnglish
 

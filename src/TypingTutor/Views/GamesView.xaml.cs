@@ -859,7 +859,7 @@ namespace TypingTutor.Views
                     typeTextBox.Text = string.Empty;
                     string msg = e.Message + Environment.NewLine +
                         AppUtils.GetLocalString("StrDoYouWantRestart", "Do you want to restart") + "?";
-                    // A result of None restarts the game; any other result stops it and unchecks
+                    // A Yes restarts the game; any other result stops it and unchecks
                     // the toggle.
                     if (MessageView.Show(this, msg, MessageTypes.Question) == MessageResults.Yes)
                     {

@@ -179,7 +179,7 @@ namespace TypingTutor.Views
                 return false;
             }
             // A keyboard and input language mismatch only asks for confirmation. MessageView.Show
-            // returns MessageBoxResult.None for agreement, so any other result cancels the save.
+            // returns MessageResults.Yes for agreement, so any other result cancels the save.
             if (keyboard.Language != LanguageUtils.GetLanguageName(inputLanguage.Culture))
             {
                 string message = AppUtils.GetLocalString("StrKeyboardInputLanguagesDiffrent", "Keyboard and Input languages are different");
@@ -846,7 +846,7 @@ namespace TypingTutor.Views
         }
         /// <summary>
         /// Deletion needs a selected user that is not the current user, administrator rights, and
-        /// confirmation. MessageView.Show returns MessageBoxResult.None for agreement.
+        /// confirmation. MessageView.Show returns MessageResults.Yes for agreement.
         /// </summary>
         private void DeleteUser()
         {
@@ -1052,7 +1052,7 @@ namespace TypingTutor.Views
             {
                 // Are you sure you want to delete 
                 string message = AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") + " " + selectedItem.Name + "?";
-                // MessageBoxResult.None means the user agreed; any other result keeps the file.
+                // MessageResults.Yes means the user agreed; any other result keeps the file.
                 if (MessageView.Show(this, message, MessageTypes.Question) != MessageResults.Yes)
                 {
                     return;
@@ -1387,7 +1387,7 @@ namespace TypingTutor.Views
         private void FactoryRadioButton_MouseUp(object sender, MouseButtonEventArgs e)
         {
             // Factory reset needs the button held for more than 8 seconds, and then a confirmation
-            // for which MessageBoxResult.None means yes.
+            // answered Yes.
             TimeSpan ts = new TimeSpan(0, 0, 8);
             if (DateTime.Now - _resetStartTime > ts)
             {

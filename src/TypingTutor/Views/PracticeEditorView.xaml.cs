@@ -118,9 +118,9 @@ namespace TypingTutor.Views
             string msg = AppUtils.GetLocalString("StrAreYouSure", "Are you sure");
             msg = msg + " " + AppUtils.GetLocalString("StrDeleteItem", "Are you sure you want to delete") +
                     " English " + AppUtils.GetLocalString("StrWords", "Words") + "?";
-            // Chapters are changed only when the dialog result equals default. Any other result
+            // Chapters are changed only when the dialog result is Yes. Any other result
             // cancels.
-            if (MessageView.Show(this, msg, MessageTypes.Question) != default)
+            if (MessageView.Show(this, msg, MessageTypes.Question) != MessageResults.Yes)
             {
                 return;
             }

@@ -105,7 +105,7 @@ namespace TypingTutor.Views
         }
 
         /// <summary>
-        /// Returns false only when the user cancels, which tells the caller to stop. OK saves
+        /// Returns false only when the user cancels, which tells the caller to stop. Yes saves
         /// first; any other answer drops the changes.
         /// </summary>
         private bool CheckChanges()
