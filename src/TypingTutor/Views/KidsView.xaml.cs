@@ -521,7 +521,11 @@ namespace TypingTutor.Views
 
         private void SaveMeasures()
         {
-
+            // Nothing is saved when no chapter was finished in this window.
+            if (_wpms.Count > 0)
+            {
+                UserUtils.SaveMetrics(_userItem, _wpms, _kpms, _accus, _retype, _errors);
+            }
         }
 
         /// <summary>
