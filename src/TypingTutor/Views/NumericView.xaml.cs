@@ -82,6 +82,7 @@ namespace TypingTutor.Views {
                                         "Unable to find file") + " " + path;
                 MessageView.Show(this, pathErrMsg, MessageTypes.Error);
             }
+            keyBoard.IsNumeric = true;
             keyBoard.Load(path);
 
             SetProperties();
