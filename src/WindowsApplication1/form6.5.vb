@@ -183,7 +183,6 @@ Partial Public Class form6
                     If Asc(e.KeyChar) = 8 Then
                         wrongcount = wrongcount - 1
                     Else
-                        wrongcount = wrongcount + 1
 
 
                         RichTextBox1.Select(i + 0, 1)

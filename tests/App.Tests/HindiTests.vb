@@ -91,10 +91,11 @@ Public Class HindiTests
         End Sub)
     End Sub
 
-    ' 10 keys, 2 wrong, in 30 s: gross 10/5/0.5 = 4, net 8/5/0.5 = 3.2, accuracy 8/10.
+    ' Backspace off, 10 keys, 2 wrong, in 30 s: gross 10/5/0.5 = 4, net 8/5/0.5 = 3.2, accuracy 8/10.
     <Fact>
     Public Sub ResultComesFromKeysTypedAndTime()
         Run("_1hindi_home_row_keys", Sub(f)
+            f.Button63.PerformClick()
             Keys(f, "dk dx ds x")
             Ticks(f, 30)
             f.Button61.PerformClick()
@@ -102,16 +103,17 @@ Public Class HindiTests
         End Sub)
     End Sub
 
-    ' Keys before the first second leave the result alone; a backspace is no mistake; a slow
-    ' typist (gross speed under 1) still gets an accuracy; the clock rolls 2:59 to 3:00.
+    ' Keys before the first second leave the result alone; a mistake mended with backspace stays
+    ' counted, the backspace is none; a slow typist (gross speed under 1) still gets an accuracy;
+    ' the clock rolls 2:59 to 3:00.
     <Fact>
     Public Sub ResultAndClockRules()
         Run("_1hindi_home_row_keys", Sub(f)
-            Keys(f, "dk dh" & ChrW(8) & "h")
+            Keys(f, "dk dx" & ChrW(8) & "h")
             Assert.Equal("0", f.Label3.Text)
             Ticks(f, 150)
             f.Button61.PerformClick()
-            Assert.Equal({"02", "30", "0", "0", "100"}, {f.Label1.Text, f.Label8.Text, f.Label3.Text, f.Label5.Text, f.Label7.Text})
+            Assert.Equal({"02", "30", "0", "0", "80"}, {f.Label1.Text, f.Label8.Text, f.Label3.Text, f.Label5.Text, f.Label7.Text})
             Ticks(f, 30)
             Assert.Equal({"03", "00"}, {f.Label1.Text, f.Label8.Text})
         End Sub)
