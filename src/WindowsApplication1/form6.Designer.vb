@@ -112,7 +112,7 @@ Partial Class form6
         Me.RichTextBox1.Location = New System.Drawing.Point(20, 10)
         Me.RichTextBox1.Name = "RichTextBox1"
         Me.RichTextBox1.ReadOnly = True
-        Me.RichTextBox1.Size = New System.Drawing.Size(1195, 115)
+        Me.RichTextBox1.Size = New System.Drawing.Size(1195, 90)
         Me.RichTextBox1.TabIndex = 0
         Me.RichTextBox1.Text = ""
         '
@@ -126,17 +126,17 @@ Partial Class form6
         '
         'PictureBox1
         '
-        Me.PictureBox1.Location = New System.Drawing.Point(5, 190)
+        Me.PictureBox1.Location = New System.Drawing.Point(5, 155)
         Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(120, 470)
+        Me.PictureBox1.Size = New System.Drawing.Size(120, 525)
         Me.PictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
         Me.PictureBox1.TabStop = False
         '
         'PictureBox2
         '
-        Me.PictureBox2.Location = New System.Drawing.Point(1110, 190)
+        Me.PictureBox2.Location = New System.Drawing.Point(1110, 155)
         Me.PictureBox2.Name = "PictureBox2"
-        Me.PictureBox2.Size = New System.Drawing.Size(120, 470)
+        Me.PictureBox2.Size = New System.Drawing.Size(120, 525)
         Me.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
         Me.PictureBox2.TabStop = False
         '
@@ -196,9 +196,9 @@ Partial Class form6
         Me.Panel1.Controls.Add(Me.Button54)
         Me.Panel1.Controls.Add(Me.Button58)
         Me.Panel1.Controls.Add(Me.Button55)
-        Me.Panel1.Location = New System.Drawing.Point(130, 190)
+        Me.Panel1.Location = New System.Drawing.Point(130, 155)
         Me.Panel1.Name = "Panel1"
-        Me.Panel1.Size = New System.Drawing.Size(975, 470)
+        Me.Panel1.Size = New System.Drawing.Size(975, 525)
         Me.Panel1.TabIndex = 2
         '
         'Label17
@@ -206,7 +206,7 @@ Partial Class form6
         Me.Label17.AutoSize = True
         Me.Label17.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label17.ForeColor = System.Drawing.Color.DarkRed
-        Me.Label17.Location = New System.Drawing.Point(130, 160)
+        Me.Label17.Location = New System.Drawing.Point(130, 130)
         Me.Label17.Name = "Label17"
         Me.Label17.Size = New System.Drawing.Size(0, 18)
         '
@@ -215,7 +215,7 @@ Partial Class form6
         Me.Button1.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button1.Location = New System.Drawing.Point(5, 5)
         Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(62, 88)
+        Me.Button1.Size = New System.Drawing.Size(62, 100)
         Me.Button1.TabStop = False
         Me.Button1.Text = "   ~      ` "
         Me.Button1.UseVisualStyleBackColor = False
@@ -225,7 +225,7 @@ Partial Class form6
         Me.Button14.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button14.Location = New System.Drawing.Point(71, 5)
         Me.Button14.Name = "Button14"
-        Me.Button14.Size = New System.Drawing.Size(62, 88)
+        Me.Button14.Size = New System.Drawing.Size(62, 100)
         Me.Button14.TabStop = False
         Me.Button14.Text = "   !     1"
         Me.Button14.UseVisualStyleBackColor = False
@@ -235,7 +235,7 @@ Partial Class form6
         Me.Button13.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button13.Location = New System.Drawing.Point(137, 5)
         Me.Button13.Name = "Button13"
-        Me.Button13.Size = New System.Drawing.Size(62, 88)
+        Me.Button13.Size = New System.Drawing.Size(62, 100)
         Me.Button13.TabStop = False
         Me.Button13.Text = "  @    2"
         Me.Button13.UseVisualStyleBackColor = False
@@ -245,7 +245,7 @@ Partial Class form6
         Me.Button12.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button12.Location = New System.Drawing.Point(203, 5)
         Me.Button12.Name = "Button12"
-        Me.Button12.Size = New System.Drawing.Size(62, 88)
+        Me.Button12.Size = New System.Drawing.Size(62, 100)
         Me.Button12.TabStop = False
         Me.Button12.Text = "  #    3"
         Me.Button12.UseVisualStyleBackColor = False
@@ -255,7 +255,7 @@ Partial Class form6
         Me.Button11.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button11.Location = New System.Drawing.Point(269, 5)
         Me.Button11.Name = "Button11"
-        Me.Button11.Size = New System.Drawing.Size(62, 88)
+        Me.Button11.Size = New System.Drawing.Size(62, 100)
         Me.Button11.TabStop = False
         Me.Button11.Text = "  $    4"
         Me.Button11.UseVisualStyleBackColor = False
@@ -265,7 +265,7 @@ Partial Class form6
         Me.Button10.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button10.Location = New System.Drawing.Point(335, 5)
         Me.Button10.Name = "Button10"
-        Me.Button10.Size = New System.Drawing.Size(62, 88)
+        Me.Button10.Size = New System.Drawing.Size(62, 100)
         Me.Button10.TabStop = False
         Me.Button10.Text = "  %     5"
         Me.Button10.UseVisualStyleBackColor = False
@@ -275,7 +275,7 @@ Partial Class form6
         Me.Button2.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button2.Location = New System.Drawing.Point(401, 5)
         Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(62, 88)
+        Me.Button2.Size = New System.Drawing.Size(62, 100)
         Me.Button2.TabStop = False
         Me.Button2.Text = "  ^     6"
         Me.Button2.UseVisualStyleBackColor = False
@@ -285,7 +285,7 @@ Partial Class form6
         Me.Button7.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button7.Location = New System.Drawing.Point(467, 5)
         Me.Button7.Name = "Button7"
-        Me.Button7.Size = New System.Drawing.Size(62, 88)
+        Me.Button7.Size = New System.Drawing.Size(62, 100)
         Me.Button7.TabStop = False
         Me.Button7.Text = " &&   7"
         Me.Button7.UseVisualStyleBackColor = False
@@ -295,7 +295,7 @@ Partial Class form6
         Me.Button4.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button4.Location = New System.Drawing.Point(533, 5)
         Me.Button4.Name = "Button4"
-        Me.Button4.Size = New System.Drawing.Size(62, 88)
+        Me.Button4.Size = New System.Drawing.Size(62, 100)
         Me.Button4.TabStop = False
         Me.Button4.Text = " *   8"
         Me.Button4.UseVisualStyleBackColor = False
@@ -305,7 +305,7 @@ Partial Class form6
         Me.Button3.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button3.Location = New System.Drawing.Point(599, 5)
         Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(62, 88)
+        Me.Button3.Size = New System.Drawing.Size(62, 100)
         Me.Button3.TabStop = False
         Me.Button3.Text = " (   9"
         Me.Button3.UseVisualStyleBackColor = False
@@ -315,7 +315,7 @@ Partial Class form6
         Me.Button9.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button9.Location = New System.Drawing.Point(665, 5)
         Me.Button9.Name = "Button9"
-        Me.Button9.Size = New System.Drawing.Size(62, 88)
+        Me.Button9.Size = New System.Drawing.Size(62, 100)
         Me.Button9.TabStop = False
         Me.Button9.Text = "  )   0"
         Me.Button9.UseVisualStyleBackColor = False
@@ -325,7 +325,7 @@ Partial Class form6
         Me.Button6.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button6.Location = New System.Drawing.Point(731, 5)
         Me.Button6.Name = "Button6"
-        Me.Button6.Size = New System.Drawing.Size(62, 88)
+        Me.Button6.Size = New System.Drawing.Size(62, 100)
         Me.Button6.TabStop = False
         Me.Button6.Text = " _   -"
         Me.Button6.UseVisualStyleBackColor = False
@@ -335,7 +335,7 @@ Partial Class form6
         Me.Button5.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button5.Location = New System.Drawing.Point(797, 5)
         Me.Button5.Name = "Button5"
-        Me.Button5.Size = New System.Drawing.Size(62, 88)
+        Me.Button5.Size = New System.Drawing.Size(62, 100)
         Me.Button5.TabStop = False
         Me.Button5.Text = "  +   ="
         Me.Button5.UseVisualStyleBackColor = False
@@ -346,7 +346,7 @@ Partial Class form6
         Me.Button.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Button.Location = New System.Drawing.Point(863, 5)
         Me.Button.Name = "Button"
-        Me.Button.Size = New System.Drawing.Size(110, 88)
+        Me.Button.Size = New System.Drawing.Size(110, 100)
         Me.Button.TabStop = False
         Me.Button.Text = "Backspace"
         Me.Button.UseVisualStyleBackColor = False
@@ -354,9 +354,9 @@ Partial Class form6
         'Button16
         '
         Me.Button16.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button16.Location = New System.Drawing.Point(40, 97)
+        Me.Button16.Location = New System.Drawing.Point(40, 109)
         Me.Button16.Name = "Button16"
-        Me.Button16.Size = New System.Drawing.Size(62, 88)
+        Me.Button16.Size = New System.Drawing.Size(62, 100)
         Me.Button16.TabStop = False
         Me.Button16.Text = "  Q     q"
         Me.Button16.UseVisualStyleBackColor = False
@@ -364,9 +364,9 @@ Partial Class form6
         'Button24
         '
         Me.Button24.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button24.Location = New System.Drawing.Point(106, 97)
+        Me.Button24.Location = New System.Drawing.Point(106, 109)
         Me.Button24.Name = "Button24"
-        Me.Button24.Size = New System.Drawing.Size(62, 88)
+        Me.Button24.Size = New System.Drawing.Size(62, 100)
         Me.Button24.TabStop = False
         Me.Button24.Text = " W w"
         Me.Button24.UseVisualStyleBackColor = False
@@ -374,9 +374,9 @@ Partial Class form6
         'Button28
         '
         Me.Button28.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button28.Location = New System.Drawing.Point(172, 97)
+        Me.Button28.Location = New System.Drawing.Point(172, 109)
         Me.Button28.Name = "Button28"
-        Me.Button28.Size = New System.Drawing.Size(62, 88)
+        Me.Button28.Size = New System.Drawing.Size(62, 100)
         Me.Button28.TabStop = False
         Me.Button28.Text = "  E     e"
         Me.Button28.UseVisualStyleBackColor = False
@@ -384,9 +384,9 @@ Partial Class form6
         'Button27
         '
         Me.Button27.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button27.Location = New System.Drawing.Point(238, 97)
+        Me.Button27.Location = New System.Drawing.Point(238, 109)
         Me.Button27.Name = "Button27"
-        Me.Button27.Size = New System.Drawing.Size(62, 88)
+        Me.Button27.Size = New System.Drawing.Size(62, 100)
         Me.Button27.TabStop = False
         Me.Button27.Text = "  R     r"
         Me.Button27.UseVisualStyleBackColor = False
@@ -394,9 +394,9 @@ Partial Class form6
         'Button26
         '
         Me.Button26.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button26.Location = New System.Drawing.Point(304, 97)
+        Me.Button26.Location = New System.Drawing.Point(304, 109)
         Me.Button26.Name = "Button26"
-        Me.Button26.Size = New System.Drawing.Size(62, 88)
+        Me.Button26.Size = New System.Drawing.Size(62, 100)
         Me.Button26.TabStop = False
         Me.Button26.Text = " T   t"
         Me.Button26.UseVisualStyleBackColor = False
@@ -404,9 +404,9 @@ Partial Class form6
         'Button25
         '
         Me.Button25.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button25.Location = New System.Drawing.Point(370, 97)
+        Me.Button25.Location = New System.Drawing.Point(370, 109)
         Me.Button25.Name = "Button25"
-        Me.Button25.Size = New System.Drawing.Size(62, 88)
+        Me.Button25.Size = New System.Drawing.Size(62, 100)
         Me.Button25.TabStop = False
         Me.Button25.Text = " Y   y"
         Me.Button25.UseVisualStyleBackColor = False
@@ -414,9 +414,9 @@ Partial Class form6
         'Button23
         '
         Me.Button23.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button23.Location = New System.Drawing.Point(436, 97)
+        Me.Button23.Location = New System.Drawing.Point(436, 109)
         Me.Button23.Name = "Button23"
-        Me.Button23.Size = New System.Drawing.Size(62, 88)
+        Me.Button23.Size = New System.Drawing.Size(62, 100)
         Me.Button23.TabStop = False
         Me.Button23.Text = " U   u"
         Me.Button23.UseVisualStyleBackColor = False
@@ -424,9 +424,9 @@ Partial Class form6
         'Button20
         '
         Me.Button20.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button20.Location = New System.Drawing.Point(502, 97)
+        Me.Button20.Location = New System.Drawing.Point(502, 109)
         Me.Button20.Name = "Button20"
-        Me.Button20.Size = New System.Drawing.Size(62, 88)
+        Me.Button20.Size = New System.Drawing.Size(62, 100)
         Me.Button20.TabStop = False
         Me.Button20.Text = " I   i"
         Me.Button20.UseVisualStyleBackColor = False
@@ -434,9 +434,9 @@ Partial Class form6
         'Button22
         '
         Me.Button22.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button22.Location = New System.Drawing.Point(568, 97)
+        Me.Button22.Location = New System.Drawing.Point(568, 109)
         Me.Button22.Name = "Button22"
-        Me.Button22.Size = New System.Drawing.Size(62, 88)
+        Me.Button22.Size = New System.Drawing.Size(62, 100)
         Me.Button22.TabStop = False
         Me.Button22.Text = "  O     o"
         Me.Button22.UseVisualStyleBackColor = False
@@ -444,9 +444,9 @@ Partial Class form6
         'Button21
         '
         Me.Button21.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button21.Location = New System.Drawing.Point(634, 97)
+        Me.Button21.Location = New System.Drawing.Point(634, 109)
         Me.Button21.Name = "Button21"
-        Me.Button21.Size = New System.Drawing.Size(62, 88)
+        Me.Button21.Size = New System.Drawing.Size(62, 100)
         Me.Button21.TabStop = False
         Me.Button21.Text = "  P     p"
         Me.Button21.UseVisualStyleBackColor = False
@@ -454,9 +454,9 @@ Partial Class form6
         'Button19
         '
         Me.Button19.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button19.Location = New System.Drawing.Point(700, 97)
+        Me.Button19.Location = New System.Drawing.Point(700, 109)
         Me.Button19.Name = "Button19"
-        Me.Button19.Size = New System.Drawing.Size(62, 88)
+        Me.Button19.Size = New System.Drawing.Size(62, 100)
         Me.Button19.TabStop = False
         Me.Button19.Text = " {   ["
         Me.Button19.UseVisualStyleBackColor = False
@@ -464,9 +464,9 @@ Partial Class form6
         'Button18
         '
         Me.Button18.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button18.Location = New System.Drawing.Point(766, 97)
+        Me.Button18.Location = New System.Drawing.Point(766, 109)
         Me.Button18.Name = "Button18"
-        Me.Button18.Size = New System.Drawing.Size(62, 88)
+        Me.Button18.Size = New System.Drawing.Size(62, 100)
         Me.Button18.TabStop = False
         Me.Button18.Text = "  }     ]"
         Me.Button18.UseVisualStyleBackColor = False
@@ -474,9 +474,9 @@ Partial Class form6
         'Button17
         '
         Me.Button17.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button17.Location = New System.Drawing.Point(832, 97)
+        Me.Button17.Location = New System.Drawing.Point(832, 109)
         Me.Button17.Name = "Button17"
-        Me.Button17.Size = New System.Drawing.Size(62, 88)
+        Me.Button17.Size = New System.Drawing.Size(62, 100)
         Me.Button17.TabStop = False
         Me.Button17.Text = " |   \"
         Me.Button17.UseVisualStyleBackColor = False
@@ -484,9 +484,9 @@ Partial Class form6
         'Button29
         '
         Me.Button29.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button29.Location = New System.Drawing.Point(60, 189)
+        Me.Button29.Location = New System.Drawing.Point(60, 213)
         Me.Button29.Name = "Button29"
-        Me.Button29.Size = New System.Drawing.Size(62, 88)
+        Me.Button29.Size = New System.Drawing.Size(62, 100)
         Me.Button29.TabStop = False
         Me.Button29.Text = " A    a"
         Me.Button29.UseVisualStyleBackColor = False
@@ -494,9 +494,9 @@ Partial Class form6
         'Button39
         '
         Me.Button39.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button39.Location = New System.Drawing.Point(126, 189)
+        Me.Button39.Location = New System.Drawing.Point(126, 213)
         Me.Button39.Name = "Button39"
-        Me.Button39.Size = New System.Drawing.Size(62, 88)
+        Me.Button39.Size = New System.Drawing.Size(62, 100)
         Me.Button39.TabStop = False
         Me.Button39.Text = "   S      s"
         Me.Button39.UseVisualStyleBackColor = False
@@ -504,9 +504,9 @@ Partial Class form6
         'Button31
         '
         Me.Button31.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button31.Location = New System.Drawing.Point(192, 189)
+        Me.Button31.Location = New System.Drawing.Point(192, 213)
         Me.Button31.Name = "Button31"
-        Me.Button31.Size = New System.Drawing.Size(62, 88)
+        Me.Button31.Size = New System.Drawing.Size(62, 100)
         Me.Button31.TabStop = False
         Me.Button31.Text = " D   d"
         Me.Button31.UseVisualStyleBackColor = False
@@ -514,9 +514,9 @@ Partial Class form6
         'Button41
         '
         Me.Button41.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button41.Location = New System.Drawing.Point(258, 189)
+        Me.Button41.Location = New System.Drawing.Point(258, 213)
         Me.Button41.Name = "Button41"
-        Me.Button41.Size = New System.Drawing.Size(62, 88)
+        Me.Button41.Size = New System.Drawing.Size(62, 100)
         Me.Button41.TabStop = False
         Me.Button41.Text = "  F     f"
         Me.Button41.UseVisualStyleBackColor = False
@@ -524,9 +524,9 @@ Partial Class form6
         'Button37
         '
         Me.Button37.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button37.Location = New System.Drawing.Point(324, 189)
+        Me.Button37.Location = New System.Drawing.Point(324, 213)
         Me.Button37.Name = "Button37"
-        Me.Button37.Size = New System.Drawing.Size(62, 88)
+        Me.Button37.Size = New System.Drawing.Size(62, 100)
         Me.Button37.TabStop = False
         Me.Button37.Text = " G   g"
         Me.Button37.UseVisualStyleBackColor = False
@@ -534,9 +534,9 @@ Partial Class form6
         'Button34
         '
         Me.Button34.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button34.Location = New System.Drawing.Point(390, 189)
+        Me.Button34.Location = New System.Drawing.Point(390, 213)
         Me.Button34.Name = "Button34"
-        Me.Button34.Size = New System.Drawing.Size(62, 88)
+        Me.Button34.Size = New System.Drawing.Size(62, 100)
         Me.Button34.TabStop = False
         Me.Button34.Text = "  H     h"
         Me.Button34.UseVisualStyleBackColor = False
@@ -544,9 +544,9 @@ Partial Class form6
         'Button30
         '
         Me.Button30.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button30.Location = New System.Drawing.Point(456, 189)
+        Me.Button30.Location = New System.Drawing.Point(456, 213)
         Me.Button30.Name = "Button30"
-        Me.Button30.Size = New System.Drawing.Size(62, 88)
+        Me.Button30.Size = New System.Drawing.Size(62, 100)
         Me.Button30.TabStop = False
         Me.Button30.Text = "  J     j"
         Me.Button30.UseVisualStyleBackColor = False
@@ -554,9 +554,9 @@ Partial Class form6
         'Button40
         '
         Me.Button40.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button40.Location = New System.Drawing.Point(522, 189)
+        Me.Button40.Location = New System.Drawing.Point(522, 213)
         Me.Button40.Name = "Button40"
-        Me.Button40.Size = New System.Drawing.Size(62, 88)
+        Me.Button40.Size = New System.Drawing.Size(62, 100)
         Me.Button40.TabStop = False
         Me.Button40.Text = "  K     k"
         Me.Button40.UseVisualStyleBackColor = False
@@ -564,9 +564,9 @@ Partial Class form6
         'Button33
         '
         Me.Button33.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button33.Location = New System.Drawing.Point(588, 189)
+        Me.Button33.Location = New System.Drawing.Point(588, 213)
         Me.Button33.Name = "Button33"
-        Me.Button33.Size = New System.Drawing.Size(62, 88)
+        Me.Button33.Size = New System.Drawing.Size(62, 100)
         Me.Button33.TabStop = False
         Me.Button33.Text = "  L     l"
         Me.Button33.UseVisualStyleBackColor = False
@@ -574,9 +574,9 @@ Partial Class form6
         'Button32
         '
         Me.Button32.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button32.Location = New System.Drawing.Point(654, 189)
+        Me.Button32.Location = New System.Drawing.Point(654, 213)
         Me.Button32.Name = "Button32"
-        Me.Button32.Size = New System.Drawing.Size(62, 88)
+        Me.Button32.Size = New System.Drawing.Size(62, 100)
         Me.Button32.TabStop = False
         Me.Button32.Text = "  :    ;"
         Me.Button32.UseVisualStyleBackColor = False
@@ -584,9 +584,9 @@ Partial Class form6
         'Button35
         '
         Me.Button35.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button35.Location = New System.Drawing.Point(720, 189)
+        Me.Button35.Location = New System.Drawing.Point(720, 213)
         Me.Button35.Name = "Button35"
-        Me.Button35.Size = New System.Drawing.Size(62, 88)
+        Me.Button35.Size = New System.Drawing.Size(62, 100)
         Me.Button35.TabStop = False
         Me.Button35.Text = "  """ + "     " + "'"
         Me.Button35.UseVisualStyleBackColor = False
@@ -595,9 +595,9 @@ Partial Class form6
         '
         Me.Button43.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button43.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button43.Location = New System.Drawing.Point(5, 281)
+        Me.Button43.Location = New System.Drawing.Point(5, 317)
         Me.Button43.Name = "Button43"
-        Me.Button43.Size = New System.Drawing.Size(120, 88)
+        Me.Button43.Size = New System.Drawing.Size(120, 100)
         Me.Button43.TabStop = False
         Me.Button43.Text = "Shift"
         Me.Button43.UseVisualStyleBackColor = False
@@ -605,9 +605,9 @@ Partial Class form6
         'Button53
         '
         Me.Button53.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button53.Location = New System.Drawing.Point(130, 281)
+        Me.Button53.Location = New System.Drawing.Point(130, 317)
         Me.Button53.Name = "Button53"
-        Me.Button53.Size = New System.Drawing.Size(62, 88)
+        Me.Button53.Size = New System.Drawing.Size(62, 100)
         Me.Button53.TabStop = False
         Me.Button53.Text = " Z    z"
         Me.Button53.UseVisualStyleBackColor = False
@@ -615,9 +615,9 @@ Partial Class form6
         'Button52
         '
         Me.Button52.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button52.Location = New System.Drawing.Point(196, 281)
+        Me.Button52.Location = New System.Drawing.Point(196, 317)
         Me.Button52.Name = "Button52"
-        Me.Button52.Size = New System.Drawing.Size(62, 88)
+        Me.Button52.Size = New System.Drawing.Size(62, 100)
         Me.Button52.TabStop = False
         Me.Button52.Text = " X   x"
         Me.Button52.UseVisualStyleBackColor = False
@@ -625,9 +625,9 @@ Partial Class form6
         'Button51
         '
         Me.Button51.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button51.Location = New System.Drawing.Point(262, 281)
+        Me.Button51.Location = New System.Drawing.Point(262, 317)
         Me.Button51.Name = "Button51"
-        Me.Button51.Size = New System.Drawing.Size(62, 88)
+        Me.Button51.Size = New System.Drawing.Size(62, 100)
         Me.Button51.TabStop = False
         Me.Button51.Text = "  C     c"
         Me.Button51.UseVisualStyleBackColor = False
@@ -635,9 +635,9 @@ Partial Class form6
         'Button50
         '
         Me.Button50.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button50.Location = New System.Drawing.Point(328, 281)
+        Me.Button50.Location = New System.Drawing.Point(328, 317)
         Me.Button50.Name = "Button50"
-        Me.Button50.Size = New System.Drawing.Size(62, 88)
+        Me.Button50.Size = New System.Drawing.Size(62, 100)
         Me.Button50.TabStop = False
         Me.Button50.Text = "  V    v"
         Me.Button50.UseVisualStyleBackColor = False
@@ -645,9 +645,9 @@ Partial Class form6
         'Button49
         '
         Me.Button49.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button49.Location = New System.Drawing.Point(394, 281)
+        Me.Button49.Location = New System.Drawing.Point(394, 317)
         Me.Button49.Name = "Button49"
-        Me.Button49.Size = New System.Drawing.Size(62, 88)
+        Me.Button49.Size = New System.Drawing.Size(62, 100)
         Me.Button49.TabStop = False
         Me.Button49.Text = "  B    b"
         Me.Button49.UseVisualStyleBackColor = False
@@ -655,9 +655,9 @@ Partial Class form6
         'Button48
         '
         Me.Button48.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button48.Location = New System.Drawing.Point(460, 281)
+        Me.Button48.Location = New System.Drawing.Point(460, 317)
         Me.Button48.Name = "Button48"
-        Me.Button48.Size = New System.Drawing.Size(62, 88)
+        Me.Button48.Size = New System.Drawing.Size(62, 100)
         Me.Button48.TabStop = False
         Me.Button48.Text = "  N    n"
         Me.Button48.UseVisualStyleBackColor = False
@@ -665,9 +665,9 @@ Partial Class form6
         'Button47
         '
         Me.Button47.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button47.Location = New System.Drawing.Point(526, 281)
+        Me.Button47.Location = New System.Drawing.Point(526, 317)
         Me.Button47.Name = "Button47"
-        Me.Button47.Size = New System.Drawing.Size(62, 88)
+        Me.Button47.Size = New System.Drawing.Size(62, 100)
         Me.Button47.TabStop = False
         Me.Button47.Text = "  M    m"
         Me.Button47.UseVisualStyleBackColor = False
@@ -675,9 +675,9 @@ Partial Class form6
         'Button46
         '
         Me.Button46.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button46.Location = New System.Drawing.Point(592, 281)
+        Me.Button46.Location = New System.Drawing.Point(592, 317)
         Me.Button46.Name = "Button46"
-        Me.Button46.Size = New System.Drawing.Size(62, 88)
+        Me.Button46.Size = New System.Drawing.Size(62, 100)
         Me.Button46.TabStop = False
         Me.Button46.Text = "  <    ,"
         Me.Button46.UseVisualStyleBackColor = False
@@ -685,9 +685,9 @@ Partial Class form6
         'Button45
         '
         Me.Button45.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button45.Location = New System.Drawing.Point(658, 281)
+        Me.Button45.Location = New System.Drawing.Point(658, 317)
         Me.Button45.Name = "Button45"
-        Me.Button45.Size = New System.Drawing.Size(62, 88)
+        Me.Button45.Size = New System.Drawing.Size(62, 100)
         Me.Button45.TabStop = False
         Me.Button45.Text = "  >    ."
         Me.Button45.UseVisualStyleBackColor = False
@@ -695,9 +695,9 @@ Partial Class form6
         'Button44
         '
         Me.Button44.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button44.Location = New System.Drawing.Point(724, 281)
+        Me.Button44.Location = New System.Drawing.Point(724, 317)
         Me.Button44.Name = "Button44"
-        Me.Button44.Size = New System.Drawing.Size(62, 88)
+        Me.Button44.Size = New System.Drawing.Size(62, 100)
         Me.Button44.TabStop = False
         Me.Button44.Text = "  ?     /"
         Me.Button44.UseVisualStyleBackColor = False
@@ -706,9 +706,9 @@ Partial Class form6
         '
         Me.Button54.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button54.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button54.Location = New System.Drawing.Point(790, 281)
+        Me.Button54.Location = New System.Drawing.Point(790, 317)
         Me.Button54.Name = "Button54"
-        Me.Button54.Size = New System.Drawing.Size(150, 88)
+        Me.Button54.Size = New System.Drawing.Size(150, 100)
         Me.Button54.TabStop = False
         Me.Button54.Text = "Shift"
         Me.Button54.UseVisualStyleBackColor = False
@@ -717,9 +717,9 @@ Partial Class form6
         '
         Me.Button58.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button58.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button58.Location = New System.Drawing.Point(130, 373)
+        Me.Button58.Location = New System.Drawing.Point(130, 421)
         Me.Button58.Name = "Button58"
-        Me.Button58.Size = New System.Drawing.Size(100, 88)
+        Me.Button58.Size = New System.Drawing.Size(100, 100)
         Me.Button58.TabStop = False
         Me.Button58.Text = "Alt"
         Me.Button58.UseVisualStyleBackColor = False
@@ -727,9 +727,9 @@ Partial Class form6
         'Button55
         '
         Me.Button55.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button55.Location = New System.Drawing.Point(236, 373)
+        Me.Button55.Location = New System.Drawing.Point(236, 421)
         Me.Button55.Name = "Button55"
-        Me.Button55.Size = New System.Drawing.Size(460, 88)
+        Me.Button55.Size = New System.Drawing.Size(460, 100)
         Me.Button55.TabStop = False
         Me.Button55.Text = ""
         Me.Button55.UseVisualStyleBackColor = False
@@ -739,7 +739,7 @@ Partial Class form6
         Me.Label2.AutoSize = True
         Me.Label2.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label2.ForeColor = System.Drawing.Color.White
-        Me.Label2.Location = New System.Drawing.Point(20, 130)
+        Me.Label2.Location = New System.Drawing.Point(20, 105)
         Me.Label2.Name = "Label2"
         Me.Label2.Text = "Time"
         '
@@ -748,7 +748,7 @@ Partial Class form6
         Me.Label1.AutoSize = True
         Me.Label1.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label1.ForeColor = System.Drawing.Color.White
-        Me.Label1.Location = New System.Drawing.Point(75, 130)
+        Me.Label1.Location = New System.Drawing.Point(75, 105)
         Me.Label1.Name = "Label1"
         Me.Label1.Text = "00"
         '
@@ -757,7 +757,7 @@ Partial Class form6
         Me.Label8.AutoSize = True
         Me.Label8.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label8.ForeColor = System.Drawing.Color.White
-        Me.Label8.Location = New System.Drawing.Point(115, 130)
+        Me.Label8.Location = New System.Drawing.Point(115, 105)
         Me.Label8.Name = "Label8"
         Me.Label8.Text = "00"
         '
@@ -766,7 +766,7 @@ Partial Class form6
         Me.Label4.AutoSize = True
         Me.Label4.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label4.ForeColor = System.Drawing.Color.White
-        Me.Label4.Location = New System.Drawing.Point(200, 130)
+        Me.Label4.Location = New System.Drawing.Point(200, 105)
         Me.Label4.Name = "Label4"
         Me.Label4.Text = "Gross speed (wpm)"
         '
@@ -775,7 +775,7 @@ Partial Class form6
         Me.Label3.AutoSize = True
         Me.Label3.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label3.ForeColor = System.Drawing.Color.White
-        Me.Label3.Location = New System.Drawing.Point(390, 130)
+        Me.Label3.Location = New System.Drawing.Point(390, 105)
         Me.Label3.Name = "Label3"
         Me.Label3.Text = "0"
         '
@@ -784,7 +784,7 @@ Partial Class form6
         Me.Label6.AutoSize = True
         Me.Label6.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label6.ForeColor = System.Drawing.Color.White
-        Me.Label6.Location = New System.Drawing.Point(470, 130)
+        Me.Label6.Location = New System.Drawing.Point(470, 105)
         Me.Label6.Name = "Label6"
         Me.Label6.Text = "Net speed (wpm)"
         '
@@ -793,7 +793,7 @@ Partial Class form6
         Me.Label5.AutoSize = True
         Me.Label5.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label5.ForeColor = System.Drawing.Color.White
-        Me.Label5.Location = New System.Drawing.Point(640, 130)
+        Me.Label5.Location = New System.Drawing.Point(640, 105)
         Me.Label5.Name = "Label5"
         Me.Label5.Text = "0"
         '
@@ -802,7 +802,7 @@ Partial Class form6
         Me.Label9.AutoSize = True
         Me.Label9.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label9.ForeColor = System.Drawing.Color.White
-        Me.Label9.Location = New System.Drawing.Point(720, 130)
+        Me.Label9.Location = New System.Drawing.Point(720, 105)
         Me.Label9.Name = "Label9"
         Me.Label9.Text = "Accuracy (%)"
         '
@@ -811,7 +811,7 @@ Partial Class form6
         Me.Label7.AutoSize = True
         Me.Label7.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label7.ForeColor = System.Drawing.Color.White
-        Me.Label7.Location = New System.Drawing.Point(860, 130)
+        Me.Label7.Location = New System.Drawing.Point(860, 105)
         Me.Label7.Name = "Label7"
         Me.Label7.Text = "0"
         '
@@ -819,7 +819,7 @@ Partial Class form6
         '
         Me.Button63.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button63.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button63.Location = New System.Drawing.Point(130, 675)
+        Me.Button63.Location = New System.Drawing.Point(130, 690)
         Me.Button63.Name = "Button63"
         Me.Button63.Size = New System.Drawing.Size(200, 40)
         Me.Button63.TabStop = False
@@ -830,7 +830,7 @@ Partial Class form6
         '
         Me.Button61.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button61.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button61.Location = New System.Drawing.Point(345, 675)
+        Me.Button61.Location = New System.Drawing.Point(345, 690)
         Me.Button61.Name = "Button61"
         Me.Button61.Size = New System.Drawing.Size(120, 40)
         Me.Button61.TabStop = False
@@ -841,7 +841,7 @@ Partial Class form6
         '
         Me.Button60.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button60.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button60.Location = New System.Drawing.Point(480, 675)
+        Me.Button60.Location = New System.Drawing.Point(480, 690)
         Me.Button60.Name = "Button60"
         Me.Button60.Size = New System.Drawing.Size(120, 40)
         Me.Button60.TabStop = False
@@ -852,7 +852,7 @@ Partial Class form6
         '
         Me.Button59.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button59.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button59.Location = New System.Drawing.Point(615, 675)
+        Me.Button59.Location = New System.Drawing.Point(615, 690)
         Me.Button59.Name = "Button59"
         Me.Button59.Size = New System.Drawing.Size(220, 40)
         Me.Button59.TabStop = False
