@@ -69,7 +69,7 @@ Partial Class form6
         Me.Button33 = New System.Windows.Forms.Button()
         Me.Button32 = New System.Windows.Forms.Button()
         Me.Button35 = New System.Windows.Forms.Button()
-        Me.Button43 = New System.Windows.Forms.Button()
+        Me.Button54 = New System.Windows.Forms.Button()
         Me.Button53 = New System.Windows.Forms.Button()
         Me.Button52 = New System.Windows.Forms.Button()
         Me.Button51 = New System.Windows.Forms.Button()
@@ -80,7 +80,7 @@ Partial Class form6
         Me.Button46 = New System.Windows.Forms.Button()
         Me.Button45 = New System.Windows.Forms.Button()
         Me.Button44 = New System.Windows.Forms.Button()
-        Me.Button54 = New System.Windows.Forms.Button()
+        Me.Button43 = New System.Windows.Forms.Button()
         Me.Button58 = New System.Windows.Forms.Button()
         Me.Button55 = New System.Windows.Forms.Button()
         Me.Label2 = New System.Windows.Forms.Label()
@@ -182,7 +182,7 @@ Partial Class form6
         Me.Panel1.Controls.Add(Me.Button33)
         Me.Panel1.Controls.Add(Me.Button32)
         Me.Panel1.Controls.Add(Me.Button35)
-        Me.Panel1.Controls.Add(Me.Button43)
+        Me.Panel1.Controls.Add(Me.Button54)
         Me.Panel1.Controls.Add(Me.Button53)
         Me.Panel1.Controls.Add(Me.Button52)
         Me.Panel1.Controls.Add(Me.Button51)
@@ -193,7 +193,7 @@ Partial Class form6
         Me.Panel1.Controls.Add(Me.Button46)
         Me.Panel1.Controls.Add(Me.Button45)
         Me.Panel1.Controls.Add(Me.Button44)
-        Me.Panel1.Controls.Add(Me.Button54)
+        Me.Panel1.Controls.Add(Me.Button43)
         Me.Panel1.Controls.Add(Me.Button58)
         Me.Panel1.Controls.Add(Me.Button55)
         Me.Panel1.Location = New System.Drawing.Point(130, 155)
@@ -591,16 +591,16 @@ Partial Class form6
         Me.Button35.Text = "  """ + "     " + "'"
         Me.Button35.UseVisualStyleBackColor = False
         '
-        'Button43
+        'Button54
         '
-        Me.Button43.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button43.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button43.Location = New System.Drawing.Point(5, 317)
-        Me.Button43.Name = "Button43"
-        Me.Button43.Size = New System.Drawing.Size(120, 100)
-        Me.Button43.TabStop = False
-        Me.Button43.Text = "Shift"
-        Me.Button43.UseVisualStyleBackColor = False
+        Me.Button54.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button54.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button54.Location = New System.Drawing.Point(5, 317)
+        Me.Button54.Name = "Button54"
+        Me.Button54.Size = New System.Drawing.Size(120, 100)
+        Me.Button54.TabStop = False
+        Me.Button54.Text = "Shift"
+        Me.Button54.UseVisualStyleBackColor = False
         '
         'Button53
         '
@@ -702,16 +702,16 @@ Partial Class form6
         Me.Button44.Text = "  ?     /"
         Me.Button44.UseVisualStyleBackColor = False
         '
-        'Button54
+        'Button43
         '
-        Me.Button54.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.Button54.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button54.Location = New System.Drawing.Point(790, 317)
-        Me.Button54.Name = "Button54"
-        Me.Button54.Size = New System.Drawing.Size(150, 100)
-        Me.Button54.TabStop = False
-        Me.Button54.Text = "Shift"
-        Me.Button54.UseVisualStyleBackColor = False
+        Me.Button43.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
+        Me.Button43.Font = New System.Drawing.Font("Verdana", 10.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Button43.Location = New System.Drawing.Point(790, 317)
+        Me.Button43.Name = "Button43"
+        Me.Button43.Size = New System.Drawing.Size(150, 100)
+        Me.Button43.TabStop = False
+        Me.Button43.Text = "Shift"
+        Me.Button43.UseVisualStyleBackColor = False
         '
         'Button58
         '
