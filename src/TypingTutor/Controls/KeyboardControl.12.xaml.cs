@@ -11,6 +11,7 @@ namespace TypingTutor.Controls
 {
     public partial class KeyboardControl : UserControl, INotifyPropertyChanged
     {
+        /* A repeat of FingerPreviewTypes (KeyboardControl.14.xaml.cs holds the one that is built).
         /// <summary>
         /// None turns the finger preview off entirely.
         /// </summary>
@@ -22,6 +23,7 @@ namespace TypingTutor.Controls
             XRay,
             Robot
         }
+        */
 
         #region finger preview
 

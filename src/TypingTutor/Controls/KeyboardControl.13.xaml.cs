@@ -8,9 +8,9 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Xml;
 using System.Globalization;
-using TypingTutor.Engine;
+// using TypingTutor.Engine;
 using TypingTutor.Properties;
-using TypingTutor.UI;
+// using TypingTutor.UI;
 using TypingTutor.Utils;
 
 namespace TypingTutor.Controls

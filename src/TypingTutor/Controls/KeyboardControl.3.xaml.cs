@@ -418,7 +418,7 @@ namespace TypingTutor.Controls
             // Default keyboards live in the program folder and every other type lives in the user
             // data folder. The Keyboards subfolder is created on demand, so callers always get an
             // existing directory.
-            if (KeyboardType == KeyboardTypes.Default)
+            if (KeyboardType == KeyboardTypes.System)
                 path = Utils.FileUtils.GetAppPath();
             else
                 path = Utils.FileUtils.GetAppDataPath();

@@ -511,7 +511,7 @@ namespace TypingTutor.Controls
         /// <summary>
         /// Indicator of type of line segment creation
         /// </summary>
-        private FingerPreviewTypes _fingerPreviewType = FingerPreviewTypes.Straight;
+        private FingerPreviewTypes _fingerPreviewType = FingerPreviewTypes.Default;
 
         /// <summary>
         /// List of all available keyboard keys in java format (Key.XXXXX)

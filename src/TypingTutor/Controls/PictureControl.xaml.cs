@@ -1,5 +1,6 @@
 using System.Windows.Controls;
 using System.Windows.Forms;
+using UserControl = System.Windows.Controls.UserControl;
 
 namespace TypingTutor.Controls
 {

@@ -15,6 +15,22 @@ namespace TypingTutor.Controls;
 /// </summary>
 public partial class RichTextControl
 {
+    /// <summary>
+    /// Inside the class the names FontStyle and HorizontalAlignment find the inherited WPF
+    /// properties before the file's aliases; these point them at the values the aliases name.
+    /// </summary>
+    private new static class FontStyle
+    {
+        public const System.Drawing.FontStyle Regular = System.Drawing.FontStyle.Regular, Bold = System.Drawing.FontStyle.Bold,
+            Italic = System.Drawing.FontStyle.Italic, Underline = System.Drawing.FontStyle.Underline;
+    }
+
+    private new static class HorizontalAlignment
+    {
+        public const Forms.HorizontalAlignment Left = Forms.HorizontalAlignment.Left, Center = Forms.HorizontalAlignment.Center,
+            Right = Forms.HorizontalAlignment.Right;
+    }
+
     #region Properties
 
     /// <summary>

@@ -1,0 +1,12 @@
+namespace TypingTutor.Controls
+{
+    /// <summary>
+    /// Typewriter ribbon the paper control prints with.
+    /// </summary>
+    public enum RibbonTypes
+    {
+        Black,
+        Red,
+        Stencil
+    }
+}
