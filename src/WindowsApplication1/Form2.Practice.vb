@@ -58,6 +58,7 @@ Partial Public Class Form2
                 i = i - 2
                 RichTextBox1.Select(i, 1)
                 RichTextBox1.SelectionBackColor = Color.White
+                RichTextBox1.SelectionColor = RichTextBox1.ForeColor
                 nhighliter()
                 j = j - 1
             End If

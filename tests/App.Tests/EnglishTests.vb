@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' WinForms runs on one thread under Mono: test classes that open forms must not run side by side.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' English typing: Form3's chooser opens Form1, whose lesson links open Form2 and, for the speed
 ' test passages, Form7 (their default instances).
 Public Class EnglishTests
@@ -131,6 +134,7 @@ Public Class EnglishTests
             Assert.Equal({"2", "0", "0"}, Labels(f).Skip(2))
             Keys(f, New String(ChrW(8), 7))
             Assert.Equal(5, M(f, "RichTextBox1").SelectionStart)
+            Assert.Equal({Color.Red, SystemColors.WindowText}, {Mark(f, 4), Mark(f, 5)})
             Assert.Equal({"1", "0", "0"}, Labels(f).Skip(2))
         End Sub)
     End Sub
