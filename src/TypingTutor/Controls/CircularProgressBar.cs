@@ -33,8 +33,7 @@ namespace TypingTutor.Controls
 
         protected override Size MeasureOverride(Size availableSize)
         {
-            return new Size(double.IsInfinity(availableSize.Width) ? 40 : Math.Min(40, availableSize.Width),
-                double.IsInfinity(availableSize.Height) ? 40 : Math.Min(40, availableSize.Height));
+            return GetDefaultSize(availableSize, 40);
         }
 
         protected override void OnRender(DrawingContext drawingContext)
@@ -52,6 +51,14 @@ namespace TypingTutor.Controls
                 drawingContext.DrawGeometry(null, new Pen(Brushes.SteelBlue, thickness), GetArc(center, radius, 0, fraction * 360));
 
             DrawCentredText(this, drawingContext, Value.ToString("0", CultureInfo.CurrentCulture), center, size / 3);
+        }
+
+        /// <summary>
+        /// A square of the given side where the layout leaves the size open, else what fits.
+        /// </summary>
+        internal static Size GetDefaultSize(Size availableSize, double side)
+        {
+            return new Size(Math.Min(side, availableSize.Width), Math.Min(side, availableSize.Height));
         }
 
         /// <summary>

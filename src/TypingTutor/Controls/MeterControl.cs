@@ -35,8 +35,7 @@ namespace TypingTutor.Controls
 
         protected override Size MeasureOverride(Size availableSize)
         {
-            return new Size(double.IsInfinity(availableSize.Width) ? 80 : Math.Min(80, availableSize.Width),
-                double.IsInfinity(availableSize.Height) ? 80 : Math.Min(80, availableSize.Height));
+            return CircularProgressBar.GetDefaultSize(availableSize, 80);
         }
 
         protected override void OnRender(DrawingContext drawingContext)

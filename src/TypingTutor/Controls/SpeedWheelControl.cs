@@ -56,8 +56,7 @@ namespace TypingTutor.Controls
 
         protected override Size MeasureOverride(Size availableSize)
         {
-            return new Size(double.IsInfinity(availableSize.Width) ? 40 : Math.Min(40, availableSize.Width),
-                double.IsInfinity(availableSize.Height) ? 40 : Math.Min(40, availableSize.Height));
+            return CircularProgressBar.GetDefaultSize(availableSize, 40);
         }
 
         protected override void OnRender(DrawingContext drawingContext)
