@@ -58,6 +58,7 @@ namespace TypingTutor.Controls
             control.BottomMove += KeyControl_BottomMove;
             control.BottomUp += KeyControl_BottomUp;
             KeyBoardPanel.Children.Add(control);
+            _prevAdded = control;
             if (DesignMode)
             {
                 KeyControlsData.Add(new System.Collections.Generic.KeyValuePair<int, string>(control.Id, control.Text.Replace(Environment.NewLine, " ")));
@@ -69,8 +70,8 @@ namespace TypingTutor.Controls
         }
 
         /// <summary>
-        /// Design mode: a new key from the key popup, the size of the key added before it and
-        /// placed to its right (on the next row when the panel is full).
+        /// Design mode: a new key from the key popup, the size of the key added (or loaded) before
+        /// it and placed to its right (on the next row when the panel is full).
         /// </summary>
         public void AddKey(int id, string text, string name, Fingers finger, bool? fingerStart, string image, bool? modifier, bool? isReturn, double returnLeftSpace, double returnTopSpace)
         {
@@ -93,7 +94,6 @@ namespace TypingTutor.Controls
             }
             control.SetMargin(left, top, panelWidth, panelHeight);
             AddKey(control);
-            _prevAdded = control;
             SetKeyDefaultColor(control);
             DrawFingers();
         }
