@@ -5,7 +5,7 @@ using System.Windows;
 
 using TypingTutor.Properties;
 
-using Toast = TypingTutor.Utils.ToastWarning;
+using Toast = TypingTutor.Views.Toast;
 
 namespace TypingTutor.Views {
     public partial class ReviewView : Window {
