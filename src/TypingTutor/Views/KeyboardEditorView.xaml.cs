@@ -127,6 +127,11 @@ namespace TypingTutor.Views
             keyboardControl.Focus();
         }
 
+        private void KeyboardControl_MesssageRaised(object sender, MessageItem e)
+        {
+            MessageView.Show(this, e.Message, e.MessageType);
+        }
+
         private void Window_Closing(object sender, CancelEventArgs e)
         {
             e.Cancel = !CheckChanges();
