@@ -37,7 +37,6 @@ namespace TypingTutor.Models
     public partial class Course
     {
         public const string CourseFileName = "Course.course";
-        private string _sourcePath;
 
         /// <summary>
         /// A new, empty course.
@@ -54,8 +53,6 @@ namespace TypingTutor.Models
         {
             if (File.Exists(path))
                 path = Path.GetDirectoryName(path);
-            _sourcePath = path;
-            CourseName = name;
 
             XmlDocument document = new();
             document.Load(Path.Combine(path, CourseFileName));
@@ -143,23 +140,7 @@ namespace TypingTutor.Models
             GamesSection.Save(path);
             KidsSection.Save(path);
             NumericSection.Save(path);
-            CopyImages(path);
             document.Save(Path.Combine(path, CourseFileName));
-        }
-
-        /// <summary>
-        /// The kids' pictures of a course read from another folder (clone, import, export) go with
-        /// it.
-        /// </summary>
-        private void CopyImages(string path)
-        {
-            if (string.IsNullOrEmpty(_sourcePath) || Path.GetFullPath(_sourcePath) == Path.GetFullPath(path))
-                return;
-            var source = Path.Combine(_sourcePath, "Kids", "Images");
-            if (!Directory.Exists(source))
-                return;
-            foreach (var file in Directory.GetFiles(source))
-                FileUtils.CopyFile(file, Path.Combine(path, "Kids", "Images", Path.GetFileName(file)));
         }
 
         private static bool HasSection(string path, string name)

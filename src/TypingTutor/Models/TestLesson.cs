@@ -1,5 +1,3 @@
-using System.Xml;
-
 namespace TypingTutor.Models
 {
     /// <summary>
@@ -9,10 +7,6 @@ namespace TypingTutor.Models
     public class TestLesson : PracticeLesson
     {
         public TestLesson()
-        {
-        }
-
-        public TestLesson(XmlNode xmlNode) : base(xmlNode)
         {
         }
 
