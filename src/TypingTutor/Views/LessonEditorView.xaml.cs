@@ -102,6 +102,7 @@ public partial class LessonEditorView : Window
             this.backColorPicker.RemoveVisibility = Visibility.Visible;
             this.backColorPicker.ColorChanged += this.BackColorPicker_ColorChanged;
             this.backColorPicker.RemoveColor += this.BackColorPicker_RemoveColor;
+            this.textTextBox.SelectionChanged += this.TextTextBox_SelectionChanged;
             this.foreColorPicker.Value = _prevForeColor;
             this.backColorPicker.Value = _prevBackColor;
             this.nameTextBox.Text = _lesson.LessonName;
