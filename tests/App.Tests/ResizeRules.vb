@@ -5,8 +5,9 @@ Public Class ResizeRules
     Public Sub ScalesFormAndControlsOnceFromWhatTheyHadWhenFirstMet()
         Using f As New Form With {.Size = New Size(400, 300)}
             Dim b As New Button With {.Bounds = New Rectangle(100, 50, 80, 40), .Font = New Font("Verdana", 20)}
-            Dim ambient As New Label
-            f.Controls.AddRange({b, ambient})
+            Dim p As New Panel, inner As New Label
+            p.Controls.Add(inner)
+            f.Controls.AddRange({b, p})
             Dim a = Screen.FromControl(f).WorkingArea
             Dim target As New Size(CInt(a.Width * 0.5), CInt(a.Height * 0.4))
             Dim sx = CSng(target.Width / 400), sy = CSng(target.Height / 300)
@@ -19,7 +20,8 @@ Public Class ResizeRules
             Assert.Equal(New Rectangle(CInt(100 * sx), CInt(50 * sy), CInt(80 * sx), CInt(40 * sy)), b.Bounds)
             Assert.Equal(New Rectangle(CInt(200 * sx), CInt(100 * sy), CInt(40 * sx), CInt(20 * sy)), later.Bounds)
             Assert.Equal(20 * Math.Min(sx, sy), b.Font.SizeInPoints, 2)
-            Assert.Equal(f.Font, ambient.Font)
+            Assert.Equal(f.Font.SizeInPoints * Math.Min(sx, sy), p.Font.SizeInPoints, 2)
+            Assert.Equal(p.Font, inner.Font)
         End Using
     End Sub
 
