@@ -1281,6 +1281,17 @@ namespace TypingTutor.Properties {
         }
 
         [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("http://localhost/mail/submit.php")]
+        public string URLFeedback {
+            get {
+                return ((string)(this["URLFeedback"]));
+            }
+            set {
+                this["URLFeedback"] = value;
+            }
+        }
+
+        [global::System.Configuration.UserScopedSettingAttribute()]
         [global::System.Configuration.DefaultSettingValueAttribute("https://www.typingtutor.example/")]
         public string URLHome {
             get {

@@ -354,7 +354,7 @@ public partial class FeedbackView : Window
             return;
         }
 
-        string? url = "http://www.feedback.example/mail/submit.php";
+        string? url = Settings.Default.URLFeedback;
         string code = "FORM_CODE_PLACEHOLDER";
         string mailType = (_feedbackType.ToString());
         string product = "Typing Tutor";
