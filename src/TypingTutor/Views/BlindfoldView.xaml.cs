@@ -300,6 +300,12 @@ namespace TypingTutor.Views
 
         private void SaveProperties()
         {
+            // The results of the finished chapters go to the user's metrics, as in the other
+            // typing views; this view counts no retypes.
+            if (_wpms.Count > 0)
+            {
+                UserUtils.SaveMetrics(_userItem, _wpms, _kpms, _accus, 0, _errors);
+            }
             // On the last chapter of the last lesson the saved place is cleared, so the next
             // session starts from the beginning. Otherwise it is stored, for example "Basics|2|5"
             // for lesson index 2, chapter index 5.

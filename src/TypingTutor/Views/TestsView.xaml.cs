@@ -613,6 +613,7 @@ namespace TypingTutor.Views
                 {
                     typeTextBox.SelectionColor = Colors.Red;
                     typeTextBox.SelectionFontUnderline = true;
+                    _errorCount += 1;
                     MediaUtils.PlayPing(_errorSound);
                 }
                 else
