@@ -23,7 +23,7 @@ namespace TypingTutor.Models
         private string? _text;
         private int _resultWPM;
         private int _resultAccuracy;
-        private string _language = "English";
+        private string _language = "en";
         /// <summary>
         /// These defaults stay in place for any element an exam file omits, because SetXml only
         /// assigns the elements it finds.
