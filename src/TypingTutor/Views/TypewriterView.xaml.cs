@@ -1086,7 +1086,7 @@ namespace TypingTutor.Views
         {
             try
             {
-                if (string.IsNullOrWhiteSpace(paperTextBox.Text))
+                if (string.IsNullOrWhiteSpace(viewTextBox.Text))
                 {
                     return;
                 }
