@@ -702,6 +702,7 @@ namespace TypingTutor.Views
           
             try
             {
+                _examTimer.Stop();
                 if (Owner != null)
                     Owner = null;
             }
