@@ -14,8 +14,6 @@ Namespace My.Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
 
-        Private resourceCulture As Global.System.Globalization.CultureInfo
-
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
@@ -25,17 +23,8 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend Property Culture() As Global.System.Globalization.CultureInfo
-            Get
-                Return resourceCulture
-            End Get
-            Set(ByVal value As Global.System.Globalization.CultureInfo)
-                resourceCulture = value
-            End Set
-        End Property
-
         Private Function Image(ByVal name As String) As Global.System.Drawing.Bitmap
-            Return CType(ResourceManager.GetObject(name, resourceCulture), Global.System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject(name), Global.System.Drawing.Bitmap)
         End Function
 
         Friend ReadOnly Property cross() As Global.System.Drawing.Bitmap
