@@ -32,7 +32,7 @@ namespace TypingTutor.Controls
             drawingContext.DrawRectangle(Brushes.Transparent, null, new Rect(0, 0, ActualWidth, ActualHeight));
             double width = ActualWidth - AxisMargin - 10;
             double height = ActualHeight - AxisMargin - 10;
-            if (width <= 0 || height <= 0 || YItems == null || YItems.Count < 1)
+            if (width <= 0 || height <= 0 || YItems.Count < 1)
                 return;
 
             double min = YItems.First();
@@ -53,15 +53,11 @@ namespace TypingTutor.Controls
             drawingContext.DrawLine(axisPen, new Point(AxisMargin, 10), new Point(AxisMargin, 10 + height));
             drawingContext.DrawLine(axisPen, new Point(AxisMargin, 10 + height), new Point(AxisMargin + width, 10 + height));
 
-            int count = Math.Max(XItems?.Count ?? 0, DataItems?.Count ?? 0);
-            if (count < 1)
-                return;
+            int count = Math.Max(XItems.Count, DataItems.Count);
             double step = count > 1 ? width / (count - 1) : 0;
-            for (int i = 0; XItems != null && i < XItems.Count; i++)
+            for (int i = 0; i < XItems.Count; i++)
                 CircularProgressBar.DrawCentredText(this, drawingContext, XItems[i], new Point(AxisMargin + i * step, 10 + height + AxisMargin / 2), fontSize);
 
-            if (DataItems == null || DataItems.Count < 1)
-                return;
             var points = DataItems.Select((v, i) => new Point(AxisMargin + i * step, 10 + height - (Math.Max(min, Math.Min(max, v)) - min) / (max - min) * height)).ToList();
             var linePen = new Pen(Brushes.SteelBlue, 2);
             for (int i = 1; i < points.Count; i++)

@@ -85,8 +85,6 @@ namespace TypingTutor.Controls
 
         internal static void DrawCentredText(FrameworkElement element, DrawingContext drawingContext, string text, Point center, double fontSize)
         {
-            if (fontSize <= 0)
-                return;
             var formattedText = new FormattedText(text, CultureInfo.CurrentCulture, FlowDirection.LeftToRight,
                 new Typeface(TextElement.GetFontFamily(element), FontStyles.Normal, FontWeights.Normal, FontStretches.Normal),
                 fontSize, TextElement.GetForeground(element) ?? Brushes.Black, VisualTreeHelper.GetDpi(element).PixelsPerDip);
