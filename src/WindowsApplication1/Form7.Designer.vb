@@ -738,9 +738,9 @@ Partial Class Form7
         '
         Me.Button43.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button43.Font = New System.Drawing.Font("Verdana", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button43.Location = New System.Drawing.Point(86, 452)
+        Me.Button43.Location = New System.Drawing.Point(810, 452)
         Me.Button43.Name = "Button43"
-        Me.Button43.Size = New System.Drawing.Size(80, 50)
+        Me.Button43.Size = New System.Drawing.Size(104, 50)
         Me.Button43.TabStop = False
         Me.Button43.Text = "Shift"
         Me.Button43.UseVisualStyleBackColor = False
@@ -749,9 +749,9 @@ Partial Class Form7
         '
         Me.Button54.BackColor = System.Drawing.Color.FromArgb(CType(CType(186, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(246, Byte), Integer))
         Me.Button54.Font = New System.Drawing.Font("Verdana", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button54.Location = New System.Drawing.Point(810, 452)
+        Me.Button54.Location = New System.Drawing.Point(86, 452)
         Me.Button54.Name = "Button54"
-        Me.Button54.Size = New System.Drawing.Size(104, 50)
+        Me.Button54.Size = New System.Drawing.Size(80, 50)
         Me.Button54.TabStop = False
         Me.Button54.Text = "Shift"
         Me.Button54.UseVisualStyleBackColor = False

@@ -94,6 +94,8 @@ Public Class EnglishTests
         Run("_3symbol_and_advance_punctuation", Sub(f)
             Keys(f, "a")
             Assert.Equal({Lit, Lit}, {M(f, "Button43").BackColor.ToArgb(), M(f, "Button13").BackColor.ToArgb()})
+            ' Button43, lit with the left hand's right5 picture, is the right Shift
+            Assert.True(M(f, "Button43").Left > M(f, "Button54").Left)
         End Sub)
     End Sub
 
@@ -104,6 +106,7 @@ Public Class EnglishTests
             Assert.IsType(Of Form7)(f)
             Assert.StartsWith("Thirty-five years", M(f, "RichTextBox1").Text)
             Assert.Equal({Lit, Lit}, {M(f, "Button43").BackColor.ToArgb(), M(f, "Button26").BackColor.ToArgb()})
+            Assert.True(M(f, "Button43").Left > M(f, "Button54").Left)
             Ticks(f, 60)
             Keys(f, "Thirty-fxxe ")
             Assert.Equal(Color.Red, Mark(f, 9))
