@@ -24,7 +24,8 @@ namespace TypingTutor.Controls
             ClearHighlights();
             KeyBoardPanel.Children.Clear();
             KeyControls.Clear();
-            KeyControlsData.Clear();
+            // leaves the (0, "") entry, the "no key" choice for a char's modifiers
+            RefreshKeyControlsData();
             _prevAdded = null;
             _leftPinkyRestKey = _leftRingRestKey = _leftMiddleRestKey = _leftIndexRestKey = _leftThumbRestKey = null;
             _rightPinkyRestKey = _rightRingRestKey = _rightMiddleRestKey = _rightIndexRestKey = _rightThumbRestKey = null;

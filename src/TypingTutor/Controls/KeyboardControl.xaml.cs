@@ -1,9 +1,12 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Resources;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
@@ -1006,6 +1009,14 @@ namespace TypingTutor.Controls
             keyIdComboBox.ItemsSource = keyboardKeys;
             // Fingers are listed in the enum's value order.
             fingerComboBox.ItemsSource = Enum.GetValues(typeof(Fingers)).Cast<Fingers>();
+            // KeyImage loads Images/Keys/<name>.png from the program's resources (named in lower
+            // case), so only the images compiled in are offered.
+            var assembly = typeof(KeyboardControl).Assembly;
+            imageComboBox.ItemsSource = new ResourceManager(assembly.GetName().Name + ".g", assembly)
+                .GetResourceSet(CultureInfo.InvariantCulture, true, true).Cast<DictionaryEntry>()
+                .Select(entry => (string)entry.Key)
+                .Where(name => name.StartsWith("images/keys/") && name.EndsWith(".png"))
+                .Select(System.IO.Path.GetFileNameWithoutExtension).ToList();
 
             // The style is looked up once for all buttons; if it is missing, the buttons keep the
             // default button style.

@@ -9,7 +9,7 @@ using TypingTutor.Properties;
 namespace TypingTutor.Utils
 {
     /// <summary>
-    /// The keyboards found on disk: the program's Keyboards folder, then the app-data Keyboards
+    /// The keyboards found on disk: the app-data Keyboards folder, then the program's Keyboards
     /// folder. Each .keyboard file names itself in the name, local_name and language attributes of
     /// its root "keyboard" element.
     /// </summary>
@@ -46,8 +46,9 @@ namespace TypingTutor.Utils
         public static void LoadKeyboardList()
         {
             var keyboards = new List<KeyboardItem>();
-            AddKeyboards(keyboards, Path.Combine(FileUtils.GetAppPath(), "Keyboards"));
+            // A keyboard saved from the designer (app data) comes before the program's one of the same name.
             AddKeyboards(keyboards, Path.Combine(FileUtils.GetAppDataPath(), "Keyboards"));
+            AddKeyboards(keyboards, Path.Combine(FileUtils.GetAppPath(), "Keyboards"));
             _keyboards = keyboards;
         }
 

@@ -1,8 +1,11 @@
 using System;
+using System.Collections.Specialized;
 using System.ComponentModel;
 using System.IO;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Threading;
+using TypingTutor.Controls;
 using TypingTutor.Utils;
 
 namespace TypingTutor.Views
@@ -10,7 +13,7 @@ namespace TypingTutor.Views
     /// <summary>
     /// The keyboard designer: KeyboardControl in design mode, where keys are placed and edited,
     /// with the commands to start, open, save and export a .keyboard file and to line up the
-    /// selected keys.
+    /// selected keys, and beside it the keyboard's chars, each with the keys that type it.
     /// </summary>
     public partial class KeyboardEditorView : Window
     {
@@ -18,6 +21,16 @@ namespace TypingTutor.Views
         {
             InitializeComponent();
             languageComboBox.ItemsSource = LanguageUtils.AllLanguages;
+            // A char's key and modifier keys are named and picked from the keyboard's keys.
+            keyColumn.ItemsSource = modifierColumn.ItemsSource = modifier2Column.ItemsSource = modifier3Column.ItemsSource = keyboardControl.KeyControlsData;
+            charKeyComboBox.ItemsSource = charModifierComboBox.ItemsSource = charModifier2ComboBox.ItemsSource = charModifier3ComboBox.ItemsSource = keyboardControl.KeyControlsData;
+            // Refilling the key list (a key updated or deleted) blanks the names in the rows shown:
+            // they are shown again once it is refilled.
+            keyboardControl.KeyControlsData.CollectionChanged += (sender, e) =>
+            {
+                if (e.Action == NotifyCollectionChangedAction.Reset)
+                    Dispatcher.BeginInvoke(new Action(charsDataGrid.Items.Refresh), DispatcherPriority.Background);
+            };
             keyboardControl.New();
         }
 
@@ -125,6 +138,34 @@ namespace TypingTutor.Views
                 case "SameSize": keyboardControl.SameSize(); break;
             }
             keyboardControl.Focus();
+        }
+
+        /// <summary>
+        /// AddChar tells the user itself (MesssageRaised) when the char is already there.
+        /// </summary>
+        private void AddCharButton_Click(object sender, RoutedEventArgs e)
+        {
+            var count = keyboardControl.KeyCharsData.Count;
+            keyboardControl.AddChar(charTextBox.Text, GetKeyId(charKeyComboBox), GetKeyId(charModifierComboBox),
+                GetKeyId(charModifier2ComboBox), GetKeyId(charModifier3ComboBox));
+            if (keyboardControl.KeyCharsData.Count > count)
+                keyboardControl.IsChanged = true;
+        }
+
+        /// <summary>
+        /// The picked key's id; 0 (none) when no key is picked.
+        /// </summary>
+        private static int GetKeyId(ComboBox comboBox)
+        {
+            return comboBox.SelectedValue is int id ? id : 0;
+        }
+
+        private void RemoveCharButton_Click(object sender, RoutedEventArgs e)
+        {
+            if (charsDataGrid.SelectedItem is not KeyChar keyChar)
+                return;
+            keyboardControl.RemoveChar(keyChar.KeyText);
+            keyboardControl.IsChanged = true;
         }
 
         private void KeyboardControl_MesssageRaised(object sender, MessageItem e)
