@@ -38,7 +38,7 @@ public partial class ColorPicker : UserControl
 			(PropertyChangedCallback)OnVDropDownChanged));
 
 	public static readonly DependencyProperty RemoveVisibilityProperty =
-		DependencyProperty.Register("Visibility", typeof(Visibility), typeof(ColorPicker),
+		DependencyProperty.Register("RemoveVisibility", typeof(Visibility), typeof(ColorPicker),
 			new FrameworkPropertyMetadata(Visibility.Collapsed,
 			FrameworkPropertyMetadataOptions.BindsTwoWayByDefault,
 			(PropertyChangedCallback)OnVisibilityChanged));
