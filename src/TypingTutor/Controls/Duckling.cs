@@ -186,7 +186,18 @@ namespace TypingTutor.Controls
             {
                 ResetStartTime();
                 _duckImage.StartAnimation();
-                _runTimer.Start();
+                if (_duckImage.Visibility != Visibility.Visible)
+                {
+                    MoveStart();
+                }
+                else if (Canvas.GetTop(_duckImage) - 2 < _maxTop)
+                {
+                    _stopTimer.Start();
+                }
+                else
+                {
+                    _runTimer.Start();
+                }
             }
 
             GameStatus = GameStatuses.Start;
@@ -278,7 +289,10 @@ namespace TypingTutor.Controls
             // is not finished.
             await Task.Delay(1000);
 
-            MoveStart();
+            if (GameStatus == GameStatuses.Start)
+            {
+                MoveStart();
+            }
         }
 
         private void HitTimer_Tick(object sender, EventArgs e)
