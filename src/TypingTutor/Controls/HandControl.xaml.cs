@@ -10,7 +10,7 @@ public partial class HandControl : UserControl
     /// unless they say otherwise.
     /// </summary>
     public static readonly DependencyProperty IsRightHandProperty =
-        DependencyProperty.Register("IsRightHand", typeof(bool), typeof(KeyboardControl),
+        DependencyProperty.Register("IsRightHand", typeof(bool), typeof(HandControl),
             new FrameworkPropertyMetadata(false, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnIsRightHandChanged));
 
     public HandControl()
