@@ -348,6 +348,14 @@ namespace TypingTutor.Controls
 
         public override async Task Hit(int index)
         {
+            // A target already under fire is taken down at once, as it has been scored.
+            if (_hitIndex >= 0 && _hitIndex != index)
+            {
+                _inadorImages[_hitIndex].Visibility = Visibility.Hidden;
+                _textBlocks[_hitIndex].Visibility = Visibility.Hidden;
+                _liveObjects.Remove(_hitIndex);
+            }
+
             _hitIndex = index;
 
             // The bullet starts at the bottom of the canvas under the invader's centre.
@@ -365,12 +373,12 @@ namespace TypingTutor.Controls
 
         public override bool WordTest(string word)
         {
-            // Hit only starts the bullet. The invader leaves _liveObjects later in the hit timer,
-            // so the list is not changed during this loop. With duplicate words, the first live
-            // match is shot.
+            // Hit only starts the bullet. The invader leaves _liveObjects later in the hit timer;
+            // Hit may drop an earlier target, so the loop returns right after it. With duplicate
+            // words, the first live match not already under fire is shot.
             foreach (int index in _liveObjects)
             {
-                if (_textBlocks[index].Text == word)
+                if (index != _hitIndex && _textBlocks[index].Text == word)
                 {
                     Hit(index);
                     AddScore(_textBlocks[index].Text);

@@ -411,7 +411,14 @@ namespace TypingTutor.Controls
         public override async Task Hit(int inti)
         {
             // There is a single rocket and a single target field. A second hit during a rocket's
-            // flight redirects that same rocket.
+            // flight redirects that same rocket, so the jet under fire is taken down at once, as
+            // it has been scored.
+            if (_hitTimer.IsEnabled && _hitJet != _jets[inti])
+            {
+                _hitJet.Image.Visibility = Visibility.Hidden;
+                _hitJet.TextBlock.Visibility = Visibility.Hidden;
+                _hitJet.IsFlying = false;
+            }
             _hitJet = _jets[inti];
 
             // The rocket launches from the canvas bottom, directly below the jet's centre.
@@ -432,9 +439,9 @@ namespace TypingTutor.Controls
             for (int i = 0; i < _jets.Length; i++)
             {
                 Jet jet = _jets[i];
-                // Only the first flying jet with that exact text is hit, so a duplicate word on
-                // another jet stays in the air.
-                if (jet.IsFlying && jet.TextBlock.Text == word)
+                // Only the first flying jet with that exact text, and not already under fire, is
+                // hit, so a duplicate word on another jet stays in the air.
+                if (jet.IsFlying && !(_hitTimer.IsEnabled && jet == _hitJet) && jet.TextBlock.Text == word)
                 {
                     Hit(i);
                     // Points are added at once, before the rocket reaches the jet.
