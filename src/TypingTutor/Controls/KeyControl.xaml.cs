@@ -405,7 +405,9 @@ namespace TypingTutor.Controls {
         // return_space is read only for return keys. Otherwise Tag keeps its current value.
         if (this.IsReturnKey) {
           XmlNode returnSpace = keyElm.SelectSingleNode("return_space");
-          this.ReturnKeyButton.Tag = returnSpace.InnerText;
+          if (returnSpace != null) {
+            this.ReturnKeyButton.Tag = returnSpace.InnerText;
+          }
         }
       }
     }
