@@ -491,22 +491,21 @@ namespace TypingTutor.Controls
         {
             var keyText = charText;
 
-            // The duplicate check runs on the raw text, before escape translation. A second "\t"
-            // entry therefore passes this check and only meets the duplicate at the dictionary Add
-            // below.
-            if (KeyChars.ContainsKey(keyText))
-            {
-                var strMsg = AppUtils.GetLocalString("StrCharacter", "Char") + " " + keyText + " " + AppUtils.GetLocalString("StrAlreadyExists", "already exists");
-                ShowMessage(strMsg, MessageTypes.Alert);
-                return;
-            }
-
             // The two-character escapes backslash-t and backslash-n, typed as text, are stored as
             // a real tab and a real newline.
             if (keyText == "\\t")
                 keyText = "\t";
             else if (keyText == @"\n")
                 keyText = "\n";
+
+            // The duplicate check runs on the translated text, so a typed escape matches the
+            // real character already stored.
+            if (KeyChars.ContainsKey(keyText))
+            {
+                var strMsg = AppUtils.GetLocalString("StrCharacter", "Char") + " " + charText + " " + AppUtils.GetLocalString("StrAlreadyExists", "already exists");
+                ShowMessage(strMsg, MessageTypes.Alert);
+                return;
+            }
 
             var keyChar = new KeyChar(keyText, keyId, modifierId, modifier2Id, modifier3Id);
             // A negative index, the default, appends. Zero or more inserts at that position in
