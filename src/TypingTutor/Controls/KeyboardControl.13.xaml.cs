@@ -311,7 +311,7 @@ namespace TypingTutor.Controls
                 else
                 {
                     KeyBoardPanel.Height = ActualHeight;
-                    KeyBoardPanel.Width = (minWdith / 38.0 * 100);
+                    KeyBoardPanel.Width = (ActualHeight / 38.0 * 100);
                 }
 
                 // The hands overlay takes the panel's size so the finger drawing lines up with the
