@@ -1,4 +1,5 @@
 using System.IO;
+using System.Linq;
 using TypingTutor.Models;
 using TypingTutor.Properties;
 using TypingTutor.Utils;
@@ -62,12 +63,19 @@ namespace TypingTutor.Tests
             section.Lessons.Add(new PracticeLesson { LessonName = "A", Chapters = { "a" } });
             section.Lessons.Add(new PracticeLesson { LessonName = "B", Chapters = { "b" } });
             section.Lessons.Add(new PracticeLesson { LessonName = "Empty", Chapters = { " " } });
+            section.Lessons.Add(new PracticeLesson { LessonName = " C ", Chapters = { "c" } });
             section.Save(folder);
             section.Lessons.RemoveAt(0);
             section.Save(folder);
 
             Assert.False(File.Exists(Path.Combine(folder, "Practices", "A.lesson")));
-            Assert.Equal("B", Assert.Single(new PracticesSection(folder).Lessons).LessonName);
+            Assert.Equal(new[] { "B", "C" }, new PracticesSection(folder).Lessons.Select(lesson => lesson.LessonName));
+
+            // A name typed with spaces is saved under the trimmed name, and that file is kept.
+            var games = new GamesSection();
+            games.Lessons.Add(new GameLesson { LessonName = " Words ", LessonText = "cat dog" });
+            games.Save(folder);
+            Assert.Equal("cat dog", Assert.Single(new GamesSection(folder).Lessons).LessonText);
         }
     }
 }
