@@ -95,7 +95,7 @@ namespace TypingTutor.Models
         {
             foreach (var item in Lessons)
             {
-                if (item.LessonName == lessonName)
+                if (item.LessonName?.Trim() == lessonName)
                     return true;
             }
             return false;
