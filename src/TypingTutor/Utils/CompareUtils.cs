@@ -97,7 +97,7 @@ public class CompareUtils
                 }
             }
             else
-                errors += trgLines.Count;
+                errors += srcWords.Count;
         }
         return errors;
     }
