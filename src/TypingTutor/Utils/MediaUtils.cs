@@ -119,6 +119,7 @@ namespace TypingTutor.Utils
 			if (speechSynthesizer == null)
 			{
 				speechSynthesizer = new SpeechSynthesizer();
+				SetVoice();
 			}
 
 			// Stop current speak
