@@ -79,7 +79,7 @@ namespace TypingTutor.Utils
         private async Task LoadImage(string filePath)
         {
             // The same stream is read twice: once by the WinRT decoder and once by the WPF image.
-            using (var fileStream = File.Open(filePath, FileMode.Open))
+            using (var fileStream = File.Open(filePath, FileMode.Open, FileAccess.Read, FileShare.Read))
             {
                 var decoder = await Windows.Graphics.Imaging.BitmapDecoder.CreateAsync(fileStream.AsRandomAccessStream());
                 _bitmap = await decoder.GetSoftwareBitmapAsync(BitmapPixelFormat.Bgra8, BitmapAlphaMode.Premultiplied);
