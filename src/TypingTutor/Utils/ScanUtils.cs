@@ -46,14 +46,12 @@ namespace TypingTutor.Utils
         /// <summary>
         /// OnScannerAdded
         /// </summary>
-        private async void OnScannerAdded(DeviceWatcher sender, DeviceInformation deviceInfo)
+        private void OnScannerAdded(DeviceWatcher sender, DeviceInformation deviceInfo)
         {
-            await Task.Run(() =>
-            {
-                // A scanner whose Id is already listed is skipped.
-                if (!IsScaneerExists(deviceInfo.Id))
-                    AppendToList(deviceInfo);
-            });
+            // A scanner whose Id is already listed is skipped. It is listed before the handler
+            // returns, so the list is complete when EnumerationCompleted fires.
+            if (!IsScaneerExists(deviceInfo.Id))
+                AppendToList(deviceInfo);
         }
 
         /// <summary>
