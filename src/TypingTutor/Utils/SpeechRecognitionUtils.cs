@@ -56,7 +56,7 @@ namespace TypingTutor.Utils
 		{
 			if (_speechRecognizer != null)
 			{
-				if (_speechRecognizer.State == SpeechRecognizerState.Idle)
+				if (_speechRecognizer.State != SpeechRecognizerState.Idle)
 				{
 					await _speechRecognizer.ContinuousRecognitionSession.StopAsync();
 				}
@@ -67,7 +67,7 @@ namespace TypingTutor.Utils
 		{
 			if (_speechRecognizer != null)
 			{
-				if (_speechRecognizer.State == SpeechRecognizerState.Idle)
+				if (_speechRecognizer.State != SpeechRecognizerState.Idle)
 				{
 					await _speechRecognizer.ContinuousRecognitionSession.PauseAsync();
 				}
@@ -78,7 +78,7 @@ namespace TypingTutor.Utils
 		{
 			if (_speechRecognizer != null)
 			{
-				if (_speechRecognizer.State == SpeechRecognizerState.Idle)
+				if (_speechRecognizer.State != SpeechRecognizerState.Idle)
 				{
 					await _speechRecognizer.ContinuousRecognitionSession.CancelAsync();
 				}
@@ -92,7 +92,7 @@ namespace TypingTutor.Utils
 				return;
 			}
 
-			if (_speechRecognizer.State == SpeechRecognizerState.Idle)
+			if (_speechRecognizer.State == SpeechRecognizerState.Paused)
 			{
 				_speechRecognizer.ContinuousRecognitionSession.Resume();
 			}
