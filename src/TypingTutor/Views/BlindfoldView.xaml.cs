@@ -627,7 +627,7 @@ namespace TypingTutor.Views
         {
             try
             {
-                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length - 1)
+                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length)
                 {
                     return string.Empty;
                 }
@@ -649,12 +649,12 @@ namespace TypingTutor.Views
         {
             try
             {
-                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length - 1)
+                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length)
                 {
                     return string.Empty;
                 }
 
-                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length - 1)
+                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length)
                 {
                     return string.Empty;
                 }
@@ -692,7 +692,7 @@ namespace TypingTutor.Views
         {
             try
             {
-                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length - 1)
+                if (string.IsNullOrEmpty(practiceTextBox.Text) || practiceTextBox.SelectionStart >= practiceTextBox.Text.Length)
                 {
                     return string.Empty;
                 }
