@@ -352,7 +352,7 @@ namespace TypingTutor.Views
             }
         }
         /// <summary>
-        /// Returns false only when the user cancels, and callers must then stop. "Yes" saves. "No"
+        /// Returns false when the user cancels or the save does not complete, and callers must then stop. "Yes" saves. "No"
         /// carries on and leaves the unsaved edits to be discarded by the caller. With no course,
         /// or no changes, it returns true without asking.
         /// </summary>
@@ -369,6 +369,10 @@ namespace TypingTutor.Views
                 if (result == MessageResults.Yes)
                 {
                     Save();
+                    if (_isChanged)
+                    {
+                        return false;
+                    }
                 }
             }
             return true;
@@ -1239,6 +1243,7 @@ namespace TypingTutor.Views
             {
                 return;
             }
+            _isChanged = false;
             coursesComboBox.SelectedItem = null;
             Course = new Course();
             _isNew = true;
@@ -1373,6 +1378,7 @@ namespace TypingTutor.Views
             {
                 Course.CourseType = CourseTypes.User;
             }
+            _isChanged = false;
             coursesComboBox.SelectedItem = null;
             courseNameTextBox.Text = "";
             localTextBox.Text = "";
@@ -1407,6 +1413,7 @@ namespace TypingTutor.Views
             languageComboBox.SelectedValue = Course.CourseLanguage;
             _isSlecting = false;
             SetCourse();
+            _isChanged = false;
             coursesComboBox.SelectedItem = null;
             Enable();
             _isChanged = true;
