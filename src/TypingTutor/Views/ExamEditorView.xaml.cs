@@ -158,6 +158,10 @@ namespace TypingTutor.Views
         //---------------------------------------------
         private void New ()
         {
+            if (!CheckChanges ())
+            {
+                return;
+            }
             tabControl.IsEnabled = true;
             _filePath = "";
             _exam = new Exam();
@@ -171,22 +175,26 @@ namespace TypingTutor.Views
         //---------------------------------------------
         private void Open ()
         {
+            if (!CheckChanges ())
+            {
+                return;
+            }
             FileDialogItem item = new (FileDialogTypes.Open, "Exam file|*.typeexam", false, "");
             if (new FileDialogView (item, this).ShowDialog() == true)
             {
-                _filePath = item.FileName;
-                // Load runs on a new instance, so _exam is replaced only after Load returns.
+                // Load runs on a new instance, so _exam and _filePath are replaced only after Load returns.
                 Exam exam = new ();
-                exam.Load (_filePath);
+                exam.Load (item.FileName);
+                _filePath = item.FileName;
                 _exam = exam;
                 tabControl.IsEnabled = true;
                 PopulateFields ();
+                // This runs only when a file was loaded, and it undoes the flags that
+                // PopulateFields raised.
+                _isChanged = false;
             }
             SaveButton.IsEnabled = true;
             CloneButton.IsEnabled = true;
-            // This runs after the dialog whether or not a file was chosen, and it also undoes the
-            // flags that PopulateFields raised.
-            _isChanged = false;
         }
         //-----------------------------------------
         private void Clone ()
@@ -251,8 +259,8 @@ namespace TypingTutor.Views
                 {
                     var strMessageText = $"{AppUtils.GetLocalString ("StrSaveChange", "Do you want to save the changes")}?";
                     var result = MessageView.Show (this, strMessageText, MessageTypes.Options);
-                    // Cancel returns false, which makes Window_Closing keep the window open. Any
-                    // other answer, including No, lets the close go on.
+                    // Cancel returns false, which makes Window_Closing keep the window open. No
+                    // lets the close go on, and Yes does so only when the save succeeds.
                     if (result == MessageResults.Cancel)
                     {
                         return false;
@@ -260,12 +268,14 @@ namespace TypingTutor.Views
                     if (result == MessageResults.Yes)
                     {
                         Save ();
+                        return !_isChanged;
                     }
                 }
             }
             catch (Exception ex)
             {
                 MessageView.Show (this, ex.Message, MessageTypes.Message);
+                return false;
             }
             return true;
         }
