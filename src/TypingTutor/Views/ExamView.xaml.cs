@@ -222,8 +222,7 @@ namespace TypingTutor.Views
 
                 // The stamp is shown only when a photo is required and the exam title, not the
                 // certificate title, contains the given text.
-                if (_exam.Title.ToLower().IndexOf("talsator") > -1)
-                    stampImage.Visibility  = Visibility.Visible;
+                stampImage.Visibility = _exam.Title.ToLower().IndexOf("talsator") > -1 ? Visibility.Visible : Visibility.Collapsed;
 
                 photoRequiredTextBlock.Text = AppUtils.GetLocalString("StrRequired", "Required");
 
@@ -478,7 +477,7 @@ namespace TypingTutor.Views
                 PrintDialog dialog = new PrintDialog();
 
                 // The printed visual is the grid as laid out on screen, 794×1123 units.
-                dialog.PrintTicket.PageOrientation = PageOrientation.Landscape;
+                dialog.PrintTicket.PageOrientation = PageOrientation.Portrait;
               
                 bool? result = new PrintDialogView(dialog) { Owner = this }.ShowDialog();
 
