@@ -95,6 +95,7 @@ public partial class FeedbackView : Window
         InitializeComponent();
 
         _feedbackType = feedbackType;
+        _errorMessage = message;
         messageTextBox.Text = message;
     }
 
