@@ -20,6 +20,7 @@ namespace TypingTutor.Views
       this.Name = name;
       this.Path = path;
       this.ItemType = itemType;
+      this.ParentPath = parentPath;
 
       // Skipped for null because the ImageSource setter also switches IconType to Image.
       if (imageSource != null)
@@ -36,6 +37,7 @@ namespace TypingTutor.Views
       this.Name = name;
       this.Path = path;
       this.ItemType = itemType;
+      this.ParentPath = parentPath;
 
       // Skipped when empty so IconType is not switched to Path.
       if (!string.IsNullOrEmpty(pathData))
