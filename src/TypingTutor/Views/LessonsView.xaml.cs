@@ -538,7 +538,10 @@ namespace TypingTutor.Views
                     var tr1 = range.Start.GetPositionAtOffset(index, LogicalDirection.Forward);
                     var tr2 = range.Start.GetPositionAtOffset(index + length, LogicalDirection.Backward);
 
-                    this.lessonTextBox.Focus();
+                    if (!this.typeTextBox.IsVisible)
+                    {
+                        this.lessonTextBox.Focus();
+                    }
                     this.lessonTextBox.Selection.Select(tr1, tr2);
                     this.lessonTextBox.BringIntoView();
                 }
@@ -608,7 +611,10 @@ namespace TypingTutor.Views
                 }
                 text += (_fingerPressDict[e.ModifierKey.Finger.ToString()].Replace("Key", e.ModifierKey.KeyName) + " ");
             }
-            text += _fingerPressDict[e.Key.Finger.ToString()].Replace("Key", e.Key.KeyName);
+            if (_fingerPressDict.TryGetValue(e.Key.Finger.ToString(), out string keyPress))
+            {
+                text += keyPress.Replace("Key", e.Key.KeyName);
+            }
             return text;
         }
 
