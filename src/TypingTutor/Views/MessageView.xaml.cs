@@ -11,8 +11,8 @@ namespace TypingTutor.Views;
 public partial class MessageView : Window
 {
     /// <summary>
-    /// Shared by every instance and never reset: Show reads it after ShowDialog returns, so it
-    /// holds whatever the most recent button click set, in this or an earlier dialog.
+    /// Shared by every instance: Show resets it before each dialog and reads it after ShowDialog
+    /// returns, so it holds the button click of that dialog, or None if none was clicked.
     /// </summary>
     private static MessageResults _messageResult;
     public MessageView()
@@ -172,6 +172,7 @@ public partial class MessageView : Window
 
             // Blocks until a button handler calls Close. The result can only be read after this
             // returns.
+            _messageResult = MessageResults.None;
             messageView.ShowDialog();
             return _messageResult;
         }
@@ -182,6 +183,7 @@ public partial class MessageView : Window
             try
             {
                 MessageView messageview = new (message: message, messageType: messageType);
+                _messageResult = MessageResults.None;
                 messageview.ShowDialog();
                 return _messageResult;
             }
