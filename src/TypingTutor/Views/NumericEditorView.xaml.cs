@@ -281,10 +281,10 @@ public partial class NumericEditorView : Window
         }
 
         string chapeter = (string)chaptersListBox.SelectedItem;
-        int index = Chapers.IndexOf(chapeter);
+        int index = chaptersListBox.SelectedIndex;
 
         if (index > 0) {
-            Chapers.Remove(chapeter);
+            Chapers.RemoveAt(index);
             Chapers.Insert(index - 1, chapeter);
             chaptersListBox.SelectedIndex = index - 1;
         }
@@ -297,10 +297,10 @@ public partial class NumericEditorView : Window
         }
 
         string chapeter = (string)chaptersListBox.SelectedItem;
-        int index = Chapers.IndexOf(chapeter);
+        int index = chaptersListBox.SelectedIndex;
 
         if (index < Chapers.Count - 1) {
-            Chapers.Remove(chapeter);
+            Chapers.RemoveAt(index);
             Chapers.Insert(index + 1, chapeter);
             chaptersListBox.SelectedIndex = index + 1;
         }

@@ -418,12 +418,10 @@ namespace TypingTutor.Views
                 }
 
                 string? chapter = (string)chaptersListBox.SelectedItem;
-                // Items are located by value. With duplicate texts, IndexOf and Remove act on the
-                // first equal entry, not necessarily the selected one.
-                int index = Chapers.IndexOf(chapter);
+                int index = chaptersListBox.SelectedIndex;
                 if (index > 0)
                 {
-                    Chapers.Remove(chapter);
+                    Chapers.RemoveAt(index);
                     Chapers.Insert(index - 1, chapter);
                     chaptersListBox.SelectedIndex = index - 1;
                 }
@@ -444,12 +442,12 @@ namespace TypingTutor.Views
                 }
 
                 string? chapter = (string)chaptersListBox.SelectedItem;
-                int index = Chapers.IndexOf(chapter);
-                // Reaching here means the item came from the list, so IndexOf is never -1. This
-                // guard only stops moving the last item.
+                int index = chaptersListBox.SelectedIndex;
+                // Reaching here means an item is selected, so the index is never -1. This guard
+                // only stops moving the last item.
                 if (index < Chapers.Count - 1)
                 {
-                    Chapers.Remove(chapter);
+                    Chapers.RemoveAt(index);
                     Chapers.Insert(index + 1, chapter);
                     chaptersListBox.SelectedIndex = index + 1;
                 }

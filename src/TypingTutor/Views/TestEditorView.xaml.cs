@@ -456,12 +456,10 @@ namespace TypingTutor.Views
                     return;
                 }
                 string s = (string)chaptersListBox.SelectedItem;
-                // IndexOf and Remove act on the first equal string. With duplicate passages, the
-                // first copy is moved, not necessarily the selected one.
-                int i = Chapers.IndexOf(chaptersListBox.SelectedItem.ToString() ?? string.Empty);
+                int i = chaptersListBox.SelectedIndex;
                 if (i > 0)
                 {
-                    Chapers.Remove(s);
+                    Chapers.RemoveAt(i);
                     Chapers.Insert(i - 1, s);
                     chaptersListBox.SelectedIndex = i - 1;
                 }
@@ -483,11 +481,11 @@ namespace TypingTutor.Views
                     return;
                 }
                 string s = (string)chaptersListBox.SelectedItem;
-                int i = Chapers.IndexOf(s);
+                int i = chaptersListBox.SelectedIndex;
                 // On the last item i equals Count - 1, so nothing moves.
                 if (i < Chapers.Count - 1)
                 {
-                    Chapers.Remove(s);
+                    Chapers.RemoveAt(i);
                     Chapers.Insert(i + 1, s);
                     chaptersListBox.SelectedIndex = i + 1;
                 }
