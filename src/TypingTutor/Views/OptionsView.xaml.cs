@@ -274,7 +274,11 @@ namespace TypingTutor.Views
             {
                 // This local shadows the _logoImage field, so the field stays null until the user
                 // browses for a new image. SaveImage therefore does not rewrite an unchanged logo.
-                BitmapImage _logoImage = new BitmapImage(new Uri(filePath));
+                BitmapImage _logoImage = new BitmapImage();
+                _logoImage.BeginInit();
+                _logoImage.CacheOption = BitmapCacheOption.OnLoad;
+                _logoImage.UriSource = new Uri(filePath);
+                _logoImage.EndInit();
                 logoImage.Source = _logoImage;
             }
 
@@ -745,6 +749,7 @@ namespace TypingTutor.Views
         /// </summary>
         private void DeleteLogoImage()
         {
+            _logoImage = null;
             var filePath = Path.Combine(FileUtils.GetAppDataPath(), "Resources", "Images", "Logo.png");
             if (File.Exists(filePath))
             {
