@@ -208,6 +208,7 @@ namespace TypingTutor.Views {
         /// layout unit, so a 2480-pixel-wide page is 2480 units wide and scrolls.
         /// </summary>
         private void ActualSize() {
+            if (_bitmapImage is null) { return; }
             imageScrollViewer.HorizontalScrollBarVisibility = System.Windows.Controls.ScrollBarVisibility.Auto;
             imageScrollViewer.VerticalScrollBarVisibility = System.Windows.Controls.ScrollBarVisibility.Auto;
 
