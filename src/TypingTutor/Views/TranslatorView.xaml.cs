@@ -60,6 +60,9 @@ namespace TypingTutor.Views
 
         private void SetAllToFiles()
         {
+            if (string.IsNullOrWhiteSpace(fromFileTextBox.Text))
+                return;
+
             string name = Path.GetFileName(fromFileTextBox.Text);
             string[] files = Directory.GetFiles(Path.GetDirectoryName(fromFileTextBox.Text));
 
@@ -337,7 +340,8 @@ namespace TypingTutor.Views
                         progressValue++;
                         progressBar.Value = progressValue;
 
-                        if (string.IsNullOrWhiteSpace(node1.InnerText))
+                        if (string.IsNullOrWhiteSpace(node1.InnerText)
+                            || node1.Attributes == null || node1.Attributes.Count == 0)
                             continue;
 
                         //mapping
@@ -355,7 +359,7 @@ namespace TypingTutor.Views
                             element2.InnerText = translationUtils.TranslateText(node1.InnerText);
 
                             //insert
-                            var node2 = parent.SelectSingleNode(targetXPath, namespaceManager);
+                            var node2 = string.IsNullOrEmpty(targetXPath) ? null : parent.SelectSingleNode(targetXPath, namespaceManager);
                             // The new entry goes right after the target entry for the previous
                             // source key, keeping source order. With no such node it goes to the
                             // start of the root.
