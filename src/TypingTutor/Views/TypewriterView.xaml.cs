@@ -966,7 +966,7 @@ namespace TypingTutor.Views
                 {
                     BitmapEncoder encoder = new PngBitmapEncoder();
                     encoder.Frames.Add(BitmapFrame.Create(bmpImage));
-                    using (Stream stm = File.OpenWrite(fileName))
+                    using (Stream stm = File.Create(fileName))
                     {
                         encoder.Save(stm);
                     }
@@ -975,7 +975,7 @@ namespace TypingTutor.Views
                 {
                     BitmapEncoder encoder = new JpegBitmapEncoder();
                     encoder.Frames.Add(BitmapFrame.Create(bmpImage));
-                    using (Stream stm = File.OpenWrite(fileName))
+                    using (Stream stm = File.Create(fileName))
                     {
                         encoder.Save(stm);
                     }
