@@ -547,7 +547,7 @@ public partial class VirtualView : Window
                 {
                     // Inserts the platform line break rather than the mapped text.
                     typeTextBox.SelectedText = Environment.NewLine;
-                    typeTextBox.SelectionStart += 1;
+                    typeTextBox.SelectionStart += Environment.NewLine.Length;
                     typeTextBox.SelectionLength = 0;
                 }
                 else
@@ -584,7 +584,7 @@ public partial class VirtualView : Window
             KeyControl? modifier2 = null;
             KeyControl? modifier3 = null;
             // Only one physical modifier is taken, the first held in the order Shift, Ctrl, Alt.
-            // Shift goes to the first slot, Ctrl to the second and Alt to the third.
+            // Whichever of them is held goes to the first slot.
             if (System.Windows.Input.Keyboard.IsKeyDown(Key.LeftShift))
             {
                 // Throws if the layout has no control with this id. The error is shown and the key
@@ -597,19 +597,19 @@ public partial class VirtualView : Window
             }
             else if (System.Windows.Input.Keyboard.IsKeyDown(Key.LeftCtrl))
             {
-                modifier2 = keyBoard.KeyControls[(int)Key.LeftCtrl];
+                modifier = keyBoard.KeyControls[(int)Key.LeftCtrl];
             }
             else if (System.Windows.Input.Keyboard.IsKeyDown(Key.RightCtrl))
             {
-                modifier2 = keyBoard.KeyControls[(int)Key.RightCtrl];
+                modifier = keyBoard.KeyControls[(int)Key.RightCtrl];
             }
             else if (System.Windows.Input.Keyboard.IsKeyDown(Key.LeftAlt))
             {
-                modifier3 = keyBoard.KeyControls[(int)Key.LeftAlt];
+                modifier = keyBoard.KeyControls[(int)Key.LeftAlt];
             }
             else if (System.Windows.Input.Keyboard.IsKeyDown(Key.RightAlt))
             {
-                modifier3 = keyBoard.KeyControls[(int)Key.RightAlt];
+                modifier = keyBoard.KeyControls[(int)Key.RightAlt];
             }
 
             if (!_virtualChars.ContainsKey((int)e.Key))
