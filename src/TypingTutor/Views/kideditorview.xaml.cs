@@ -196,11 +196,11 @@ public partial class KidEditorView
             var translatedText = _translationUtils.TranslateText(origLang);
             _chapter.Text = translatedText;
             var index = Chapers.IndexOf(_chapter);
-            if (index > 0)
+            if (index >= 0)
             {
                 Chapers.Remove(_chapter);
-                Chapers.Insert(index - 1, _chapter);
-                chaptersListBox.SelectedIndex = index - 1;
+                Chapers.Insert(index, _chapter);
+                chaptersListBox.SelectedIndex = index;
             }
         }
         catch (Exception ex)
