@@ -11,7 +11,8 @@ namespace TypingTutor.Controls
 {
     public partial class KeyboardControl : UserControl, INotifyPropertyChanged
     {
-        /* A repeat of FingerPreviewTypes (KeyboardControl.14.xaml.cs holds the one that is built).
+        /* A repeat of FingerPreviewTypes (KeyboardControl.DesignModeAndTypes.cs holds the one that
+           is built).
         /// <summary>
         /// None turns the finger preview off entirely.
         /// </summary>
