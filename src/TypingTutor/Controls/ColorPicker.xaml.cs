@@ -7,7 +7,6 @@ using System.Windows.Input;
 using System.Windows.Media;
 using Color = System.Windows.Media.Color;
 using TypingTutor.Utils;
-using WFlyColor = System.Windows.Media.Color;
 
 namespace TypingTutor.Controls;
 
@@ -216,7 +215,7 @@ public partial class ColorPicker : UserControl
 		colorShadeSelector.RenderTransform = _shadeSelectorTransform;
 	}
 
-	private void SetColorSliderPosion(WFlyColor? color)
+	private void SetColorSliderPosion(Color? color)
 	{
 		// Order matters here. The hue slider must be set before the shading rectangle reads it.
 		// SetColorCanvasPosition then replaces the colour that SetCanvasSliderColor worked out
@@ -235,7 +234,7 @@ public partial class ColorPicker : UserControl
 	/// </summary>
 	private void SetColorSliderPosion(HsvColor hsv) => spectrumSlider.Value = 360.0d - hsv.H;
 
-	public void SetColorCanvasPosition(WFlyColor? color)
+	public void SetColorCanvasPosition(Color? color)
 	{
 		if (color is null || !color.HasValue) return;
 
@@ -305,7 +304,7 @@ public partial class ColorPicker : UserControl
 		DropDown = false;
 	}
 
-	private void SetRGBValues(WFlyColor? color)
+	private void SetRGBValues(Color? color)
 	{
 		this.redSlider.Value = color!.Value.R;
 		this.greenSlider.Value = color.Value.G;
@@ -328,7 +327,7 @@ public partial class ColorPicker : UserControl
 
 		// FromRgb always gives alpha 255, so a transparent list colour becomes opaque once the RGB
 		// sliders are used.
-		var color = WFlyColor.FromRgb(Convert.ToByte(r), Convert.ToByte(g), Convert.ToByte(b));
+		var color = Color.FromRgb(Convert.ToByte(r), Convert.ToByte(g), Convert.ToByte(b));
 
 		SelectedColor = color;
 

@@ -64,13 +64,13 @@ public partial class KeyboardControl : INotifyPropertyChanged
             // way to a key gets the ring colour at double width.
             if (isRest || !ShowFingerLineColors)
             {
-                ((Shape)_leftRingPath).Stroke = _fingerLineBrush;
-                ((Shape)_leftRingPath).StrokeThickness = 1.0;
+                _leftRingPath.Stroke = _fingerLineBrush;
+                _leftRingPath.StrokeThickness = 1.0;
             }
             else
             {
-                ((Shape)_leftRingPath).Stroke = _leftRingBrush;
-                ((Shape)_leftRingPath).StrokeThickness = 2.0;
+                _leftRingPath.Stroke = _leftRingBrush;
+                _leftRingPath.StrokeThickness = 2.0;
             }
 
             return;
@@ -362,13 +362,13 @@ public partial class KeyboardControl : INotifyPropertyChanged
             _leftRingPath.Data = geometryGroup2;
             if (isRest || !ShowFingerLineColors)
             {
-                ((Shape)_leftRingPath).Stroke = _fingerLineBrush;
-                ((Shape)_leftRingPath).StrokeThickness = 1.0;
+                _leftRingPath.Stroke = _fingerLineBrush;
+                _leftRingPath.StrokeThickness = 1.0;
             }
             else
             {
-                ((Shape)_leftRingPath).Stroke = _leftRingBrush;
-                ((Shape)_leftRingPath).StrokeThickness = 2.0;
+                _leftRingPath.Stroke = _leftRingBrush;
+                _leftRingPath.StrokeThickness = 2.0;
             }
         }
         catch (Exception exception5)
