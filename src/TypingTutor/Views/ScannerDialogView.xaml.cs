@@ -212,7 +212,7 @@ namespace TypingTutor.Views {
             imageScrollViewer.HorizontalScrollBarVisibility = System.Windows.Controls.ScrollBarVisibility.Auto;
             imageScrollViewer.VerticalScrollBarVisibility = System.Windows.Controls.ScrollBarVisibility.Auto;
 
-            PreviewImage.Width = _bitmapImage!.PixelWidth;
+            PreviewImage.Width = _bitmapImage.PixelWidth;
             PreviewImage.Height = _bitmapImage.PixelHeight;
             PreviewImage.HorizontalAlignment = HorizontalAlignment.Center;
             PreviewImage.VerticalAlignment = VerticalAlignment.Center;

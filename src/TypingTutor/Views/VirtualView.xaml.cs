@@ -581,8 +581,6 @@ public partial class VirtualView : Window
         try
         {
             KeyControl? modifier = null;
-            KeyControl? modifier2 = null;
-            KeyControl? modifier3 = null;
             // Only one physical modifier is taken, the first held in the order Shift, Ctrl, Alt.
             // Whichever of them is held goes to the first slot.
             if (System.Windows.Input.Keyboard.IsKeyDown(Key.LeftShift))
@@ -617,7 +615,7 @@ public partial class VirtualView : Window
                 return;
             }
 
-            string? text = _virtualChars[(int)e.Key].GetText(modifier, modifier2, modifier3);
+            string? text = _virtualChars[(int)e.Key].GetText(modifier);
             typeTextBox.Focus();
             if (!string.IsNullOrEmpty(text))
             {
