@@ -22,7 +22,7 @@ namespace TypingTutor.Controls
         private SoundPlayer _bombPlayer;
 
         private int _invadersCount = 9;
-        private Image[] _inadorImages = new Image[9];
+        private Image[] _invaderImages = new Image[9];
         /// <summary>
         /// -1 means no bullet is in flight.
         /// </summary>
@@ -72,7 +72,7 @@ namespace TypingTutor.Controls
             var invaderImageSource = new BitmapImage(new Uri(System.IO.Path.Combine(ImagesDirectory, "Invader.png")));
             for (int i = 0; i < _invadersCount; i++)
             {
-                _inadorImages[i] = new Image { Source = invaderImageSource, Visibility = Visibility.Hidden };
+                _invaderImages[i] = new Image { Source = invaderImageSource, Visibility = Visibility.Hidden };
                 _textBlocks[i] = new TextBlock
                 {
                     FontSize = 14,
@@ -81,7 +81,7 @@ namespace TypingTutor.Controls
                     Visibility = Visibility.Hidden
                 };
 
-                _canvas.Children.Add(_inadorImages[i]);
+                _canvas.Children.Add(_invaderImages[i]);
                 _canvas.Children.Add(_textBlocks[i]);
             }
 
@@ -116,20 +116,20 @@ namespace TypingTutor.Controls
 
             // The bullet rises 20 px per tick and follows the moving invader's current left edge.
             Canvas.SetTop(_bullet, Canvas.GetTop(_bullet) - 20);
-            Canvas.SetLeft(_bullet, Canvas.GetLeft(_inadorImages[_hitIndex]) + 34);
+            Canvas.SetLeft(_bullet, Canvas.GetLeft(_invaderImages[_hitIndex]) + 34);
 
             // The bullet counts as a hit once its top passes 25 px below the invader's top.
-            if (Canvas.GetTop(_bullet) < Canvas.GetTop(_inadorImages[_hitIndex]) + 25)
+            if (Canvas.GetTop(_bullet) < Canvas.GetTop(_invaderImages[_hitIndex]) + 25)
             {
                 _hitTimer.Stop();
-                _inadorImages[_hitIndex].Visibility = Visibility.Hidden;
+                _invaderImages[_hitIndex].Visibility = Visibility.Hidden;
                 _textBlocks[_hitIndex].Visibility = Visibility.Hidden;
                 _liveObjects.Remove(_hitIndex);
 
                 // _hitIndex is still needed here to centre the blast, so it is reset only
                 // afterwards.
-                Canvas.SetLeft(_bombImage, Canvas.GetLeft(_inadorImages[_hitIndex]) + _inadorImages[_hitIndex].ActualWidth / 2);
-                Canvas.SetTop(_bombImage, Canvas.GetTop(_inadorImages[_hitIndex]) + _inadorImages[_hitIndex].ActualHeight / 2);
+                Canvas.SetLeft(_bombImage, Canvas.GetLeft(_invaderImages[_hitIndex]) + _invaderImages[_hitIndex].ActualWidth / 2);
+                Canvas.SetTop(_bombImage, Canvas.GetTop(_invaderImages[_hitIndex]) + _invaderImages[_hitIndex].ActualHeight / 2);
                 _hitIndex = -1;
 
                 _bombImage.Width = 5; _bombImage.Height = 5;
@@ -263,24 +263,24 @@ namespace TypingTutor.Controls
             {
                 if (i < 5)
                 {
-                    Canvas.SetLeft(_inadorImages[i], topPos);
+                    Canvas.SetLeft(_invaderImages[i], topPos);
                     Canvas.SetLeft(_textBlocks[i], topPos);
-                    Canvas.SetTop(_inadorImages[i], 20);
+                    Canvas.SetTop(_invaderImages[i], 20);
                     Canvas.SetTop(_textBlocks[i], 0);
                     topPos += 79;
                 }
                 else
                 {
-                    Canvas.SetLeft(_inadorImages[i], topPos2);
+                    Canvas.SetLeft(_invaderImages[i], topPos2);
                     Canvas.SetLeft(_textBlocks[i], topPos2);
-                    Canvas.SetTop(_inadorImages[i], 85);
+                    Canvas.SetTop(_invaderImages[i], 85);
                     Canvas.SetTop(_textBlocks[i], 65);
                     topPos2 += 79;
                 }
 
                 _liveObjects.Add(i);
                 _textBlocks[i].Text = GameWords[GetRandom(0, GameWords.Length - 1)];
-                _inadorImages[i].Visibility = Visibility.Visible;
+                _invaderImages[i].Visibility = Visibility.Visible;
                 _textBlocks[i].Visibility = Visibility.Visible;
 
                 _runTimer.Start();
@@ -306,22 +306,22 @@ namespace TypingTutor.Controls
             {
                 int index = _liveObjects[i];
 
-                Canvas.SetLeft(_inadorImages[index], Canvas.GetLeft(_inadorImages[index]) + 2);
+                Canvas.SetLeft(_invaderImages[index], Canvas.GetLeft(_invaderImages[index]) + 2);
                 // The text follows the already-moved image, ending 2 px to its right.
-                Canvas.SetLeft(_textBlocks[index], Canvas.GetLeft(_inadorImages[index]) + 2);
+                Canvas.SetLeft(_textBlocks[index], Canvas.GetLeft(_invaderImages[index]) + 2);
 
                 // At the right edge an invader wraps to the left and drops by twice its height.
-                if ((Canvas.GetLeft(_inadorImages[index]) + _inadorImages[index].ActualWidth) >= _canvas.ActualWidth)
+                if ((Canvas.GetLeft(_invaderImages[index]) + _invaderImages[index].ActualWidth) >= _canvas.ActualWidth)
                 {
-                    Canvas.SetLeft(_inadorImages[index], 0);
+                    Canvas.SetLeft(_invaderImages[index], 0);
                     Canvas.SetLeft(_textBlocks[index], 0);
 
-                    Canvas.SetTop(_inadorImages[index], (Canvas.GetTop(_inadorImages[index]) + _inadorImages[index].ActualHeight * 2));
-                    Canvas.SetTop(_textBlocks[index], Canvas.GetTop(_inadorImages[index]) - 20);
+                    Canvas.SetTop(_invaderImages[index], (Canvas.GetTop(_invaderImages[index]) + _invaderImages[index].ActualHeight * 2));
+                    Canvas.SetTop(_textBlocks[index], Canvas.GetTop(_invaderImages[index]) - 20);
                 }
 
                 // An invader within 50 px of the bottom ends the wave.
-                if (Canvas.GetTop(_inadorImages[index]) >= _canvas.ActualHeight - 50)
+                if (Canvas.GetTop(_invaderImages[index]) >= _canvas.ActualHeight - 50)
                 {
                     ReStart();
                 }
@@ -332,7 +332,7 @@ namespace TypingTutor.Controls
         {
             for (var i = 0; i < _invadersCount; i++)
             {
-                _inadorImages[i].Visibility = Visibility.Hidden;
+                _invaderImages[i].Visibility = Visibility.Hidden;
                 _textBlocks[i].Visibility = Visibility.Hidden;
             }
         }
@@ -341,7 +341,7 @@ namespace TypingTutor.Controls
         {
             for (var i = 0; i < _invadersCount; i++)
             {
-                _inadorImages[i].Visibility = Visibility.Visible;
+                _invaderImages[i].Visibility = Visibility.Visible;
                 _textBlocks[i].Visibility = Visibility.Visible;
             }
         }
@@ -351,7 +351,7 @@ namespace TypingTutor.Controls
             // A target already under fire is taken down at once, as it has been scored.
             if (_hitIndex >= 0 && _hitIndex != index)
             {
-                _inadorImages[_hitIndex].Visibility = Visibility.Hidden;
+                _invaderImages[_hitIndex].Visibility = Visibility.Hidden;
                 _textBlocks[_hitIndex].Visibility = Visibility.Hidden;
                 _liveObjects.Remove(_hitIndex);
             }
@@ -359,7 +359,7 @@ namespace TypingTutor.Controls
             _hitIndex = index;
 
             // The bullet starts at the bottom of the canvas under the invader's centre.
-            Canvas.SetLeft(_bullet, Canvas.GetLeft(_inadorImages[_hitIndex]) + _inadorImages[_hitIndex].ActualWidth / 2);
+            Canvas.SetLeft(_bullet, Canvas.GetLeft(_invaderImages[_hitIndex]) + _invaderImages[_hitIndex].ActualWidth / 2);
             Canvas.SetTop(_bullet, _canvas.ActualHeight);
             _bullet.Visibility = Visibility.Visible;
 
