@@ -352,9 +352,9 @@ namespace TypingTutor.Views
             }
         }
         /// <summary>
-        /// Returns false when the user cancels or the save does not complete, and callers must then stop. "Yes" saves. "No"
-        /// carries on and leaves the unsaved edits to be discarded by the caller. With no course,
-        /// or no changes, it returns true without asking.
+        /// Returns false when the user cancels or the save does not complete, and callers must
+        /// then stop. "Yes" saves. "No" carries on and leaves the unsaved edits to be discarded by
+        /// the caller. With no course, or no changes, it returns true without asking.
         /// </summary>
         private bool CheckChanges()
         {

@@ -182,7 +182,8 @@ namespace TypingTutor.Views
             FileDialogItem item = new (FileDialogTypes.Open, "Exam file|*.typeexam", false, "");
             if (new FileDialogView (item, this).ShowDialog() == true)
             {
-                // Load runs on a new instance, so _exam and _filePath are replaced only after Load returns.
+                // Load runs on a new instance, so _exam and _filePath are replaced only after Load
+                // returns.
                 Exam exam = new ();
                 exam.Load (item.FileName);
                 _filePath = item.FileName;
