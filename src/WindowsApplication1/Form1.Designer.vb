@@ -551,7 +551,7 @@ Partial Class Form1
         Me.Button1.BackColor = System.Drawing.Color.FromArgb(CType(CType(118, Byte), Integer), CType(CType(163, Byte), Integer), CType(CType(238, Byte), Integer))
         Me.Button1.FlatAppearance.BorderColor = System.Drawing.Color.White
         Me.Button1.FlatAppearance.BorderSize = 2
-        Me.Button1.Location = New System.Drawing.Point(100, 1300)
+        Me.Button1.Location = New System.Drawing.Point(100, 885)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(106, 43)
         Me.Button1.TabIndex = 5
@@ -573,7 +573,7 @@ Partial Class Form1
         Me.Button2.BackColor = System.Drawing.Color.FromArgb(CType(CType(118, Byte), Integer), CType(CType(163, Byte), Integer), CType(CType(238, Byte), Integer))
         Me.Button2.FlatAppearance.BorderColor = System.Drawing.Color.White
         Me.Button2.FlatAppearance.BorderSize = 2
-        Me.Button2.Location = New System.Drawing.Point(751, 1300)
+        Me.Button2.Location = New System.Drawing.Point(751, 885)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(106, 43)
         Me.Button2.TabIndex = 6
