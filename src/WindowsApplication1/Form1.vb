@@ -9,6 +9,20 @@ Public Class Form1
     ''' Learning Tips, 4 Ready To Start. Only Timer1_Tick reads it for rendering.
     ''' </summary>
     Dim slider As Integer = 0
+    Private calltabHandler As EventHandler = AddressOf calltab
+
+    Private Sub clearPanel()
+        Do While Panel1.Controls.Count > 0
+            Dim c As Control = Panel1.Controls(0)
+            Dim f As Font = c.Font
+            Dim pb As PictureBox = TryCast(c, PictureBox)
+            Panel1.Controls.Remove(c)
+            If pb IsNot Nothing AndAlso pb.Image IsNot Nothing Then pb.Image.Dispose()
+            c.Dispose()
+            If TypeOf c Is Label AndAlso f IsNot Panel1.Font Then f.Dispose()
+        Loop
+    End Sub
+
     Private Sub TabPage1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     End Sub
@@ -311,7 +325,7 @@ Public Class Form1
 
         ' Every page builder clears Panel1 first, so only one page's controls show at a time and
         ' rebuilding a page does not stack a second copy.
-        Panel1.Controls.Clear()
+        clearPanel()
 
         Dim label1 As New Label
         Dim label2 As New Label
@@ -353,7 +367,7 @@ Public Class Form1
 
     Private Sub pressingButtons()
 
-        Panel1.Controls.Clear()
+        clearPanel()
 
         Dim label1 As New Label
         Dim fonts As FontFamily
@@ -376,7 +390,7 @@ Public Class Form1
 
     Private Sub learningTips()
 
-        Panel1.Controls.Clear()
+        clearPanel()
 
 
         Dim label1 As New Label
@@ -442,7 +456,7 @@ Public Class Form1
     ''' Page 4 of the slideshow. It also relabels Next as Start.
     ''' </summary>
     Private Sub readytoStart()
-        Panel1.Controls.Clear()
+        clearPanel()
         Dim label1 As New Label
         Dim fonts1, fonts2, fonts3 As FontFamily
         Dim label2 As New Label
@@ -495,11 +509,12 @@ Public Class Form1
         ' to the front keeps it above the panel wherever they overlap.
         Button2.BringToFront()
         ' Only on the last page does Next take on a second job. calltab is attached to
-        ' Button2.Click alongside Button2_Click, so from then on a Next click also selects the
-        ' Beginner Course tab.
+        ' Button2.Click alongside Button2_Click, so until Previous is clicked a Next click also
+        ' selects the Beginner Course tab.
         If slider = 4 Then
             Button2.Text = "Start"
-            AddHandler Button2.Click, AddressOf calltab
+            RemoveHandler Button2.Click, calltabHandler
+            AddHandler Button2.Click, calltabHandler
 
         End If
 
@@ -526,7 +541,7 @@ Public Class Form1
     ''' Page 0, the page shown first after load.
     ''' </summary>
     Private Sub basicsTips()
-        Panel1.Controls.Clear()
+        clearPanel()
 
         Dim label1 As New Label
         Dim label2 As New Label
@@ -620,6 +635,8 @@ Public Class Form1
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         slider = slider - 1
+        RemoveHandler Button2.Click, calltabHandler
+        Button2.Text = "Next"
         Me.Timer1.Start()
         ' Keeps Next above Panel1 after going back, as readytoStart does.
         Button2.BringToFront()

@@ -30,12 +30,12 @@ Public Class Jobs
         Dim f = My.Forms.Form1
         Tick(f)
         Dim pages As New List(Of String) From {f.Label1.Text}
-        For Each b In {f.Button2, f.Button1, f.Button2, f.Button2, f.Button2, f.Button2}
+        For Each b In {f.Button2, f.Button1, f.Button2, f.Button2, f.Button2, f.Button2, f.Button1, f.Button2}
             b.PerformClick()
             Tick(f)
             pages.Add(f.Label1.Text)
         Next
-        Assert.Equal({"Basic Tips", "Finger Position", "Basic Tips", "Finger Position", "Pressing Buttons", "Learning Tips", "Ready To Start"}, pages)
+        Assert.Equal({"Basic Tips", "Finger Position", "Basic Tips", "Finger Position", "Pressing Buttons", "Learning Tips", "Ready To Start", "Learning Tips", "Ready To Start"}, pages)
         Assert.Equal("Start", f.Button2.Text)
         For Each b In {f.Button1, f.Button2}
             Assert.True(b.Visible And f.lession5.ClientRectangle.Contains(b.Bounds))
