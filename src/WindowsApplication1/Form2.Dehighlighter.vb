@@ -236,7 +236,7 @@ Partial Public Class Form2
                 Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button29.BackColor = Color.FromArgb(186, 208, 246)
             Case 34
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button49.BackColor = Color.FromArgb(186, 208, 246)
             Case 35
                 Button43.BackColor = Color.FromArgb(186, 208, 246)
@@ -251,7 +251,7 @@ Partial Public Class Form2
                 Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button41.BackColor = Color.FromArgb(186, 208, 246)
             Case 39
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button37.BackColor = Color.FromArgb(186, 208, 246)
             Case 40
                 Button54.BackColor = Color.FromArgb(186, 208, 246)

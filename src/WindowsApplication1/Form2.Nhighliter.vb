@@ -328,7 +328,8 @@ Partial Public Class Form2
                 Button53.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.cs2
             Case 32
-                If h = 121 Or h = 89 Or h = 86 Or h = 73 Or h = 79 Or h = 80 Or h = 72 Or h = 74 Or h = 75 Or h = 76 Or h = 78 Or h = 77 Or h = 117 Or h = 105 Or h = 111 Or h = 112 Or h = 104 Or h = 106 Or h = 107 Or h = 108 Or h = 110 Or h = 109 Then
+                Dim p As Integer = If(i > 0, Asc(ss(i - 1)), 0)
+                If p = 121 Or p = 89 Or p = 86 Or p = 73 Or p = 79 Or p = 80 Or p = 72 Or p = 74 Or p = 75 Or p = 76 Or p = 78 Or p = 77 Or p = 117 Or p = 105 Or p = 111 Or p = 112 Or p = 104 Or p = 106 Or p = 107 Or p = 108 Or p = 110 Or p = 109 Then
                     PictureBox2.Image = My.Resources.right1
                     Button55.BackColor = Color.FromArgb(130, 244, 107)
                     PictureBox1.Image = My.Resources.cs1
@@ -344,7 +345,7 @@ Partial Public Class Form2
                 PictureBox2.Image = My.Resources.right5
             Case 66
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button49.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
             Case 67
@@ -369,7 +370,7 @@ Partial Public Class Form2
                 PictureBox2.Image = My.Resources.right5
             Case 71
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button37.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
             Case 72
@@ -507,13 +508,13 @@ Partial Public Class Form2
                 PictureBox2.Image = My.Resources.right5
                 Button54.BackColor = Color.FromArgb(130, 244, 107)
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
-                PictureBox1.Image = My.Resources.cs1
+                PictureBox1.Image = My.Resources.left5
             Case 59
                 PictureBox2.Image = My.Resources.right5
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.cs1
             Case 45
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button6.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.cs1
 

@@ -97,6 +97,13 @@ Public Class EnglishTests
             ' Button43, lit with the left hand's right5 picture, is the right Shift
             Assert.True(M(f, "Button43").Left > M(f, "Button54").Left)
         End Sub)
+        Run("_3learn_to_burst_a_capital_letter", Sub(f)
+            ' "B" is a left-hand key: the right Shift is lit for it, and cleared once it is typed
+            Keys(f, "Ann ")
+            Assert.Equal({Lit, Unlit}, {M(f, "Button43").BackColor.ToArgb(), M(f, "Button54").BackColor.ToArgb()})
+            Keys(f, "B")
+            Assert.Equal(Unlit, M(f, "Button43").BackColor.ToArgb())
+        End Sub)
     End Sub
 
     ' 12 keys, 2 wrong, in 60 s: gross 12/5 = 2, net 10/5 = 2, accuracy 10/12.
