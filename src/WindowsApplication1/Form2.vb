@@ -576,7 +576,7 @@ Partial Public Class Form2
                 PictureBox1.Image = My.Resources.left5
             ' 58 is ":", shift plus the ";" key (Button32).
             Case 58
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button54.BackColor = Color.FromArgb(130, 244, 107)
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.left5
@@ -588,7 +588,7 @@ Partial Public Class Form2
 
             ' 45 is "-".
             Case 45
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button6.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.cs1
             ' 95 is "_", shift plus the "-" key (Button6).
