@@ -73,7 +73,7 @@ Partial Public Class form6
                 Button9.BackColor = Color.FromArgb(186, 208, 246)
             Case 17
                 blink2 = False
-                Button14.Font = New Font("Kruti Dev 011", 15, FontStyle.Bold)
+                Button14.Font = New Font("Kruti Dev 011", 13, FontStyle.Bold)
                 Button14.Text = "   !     1"
                 Button14.BackColor = Color.FromArgb(186, 208, 246)
             Case 18
