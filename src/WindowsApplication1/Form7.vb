@@ -24,7 +24,7 @@ Partial Public Class Form7
             ' A shifted symbol lights its base key and a Shift button. For example, "{" lights
             ' Button54 and Button19, while "[" lights Button19 alone, because both are on one
             ' physical key. Shifted right-hand keys light Button54 and set PictureBox1 to left5.
-            ' Most shifted left-hand keys light Button43 and set PictureBox2 to right5.
+            ' Shifted left-hand keys light Button43 and set PictureBox2 to right5.
             Case Asc("{"c)
                 ' In the cases that call it, clearpicture() runs before anything is lit. That
                 ' order means nothing it resets can touch this character's highlights.
@@ -419,7 +419,7 @@ Partial Public Class Form7
             Case Asc("B"c)
                 clearpicture()
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button49.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
 
@@ -454,7 +454,7 @@ Partial Public Class Form7
             Case Asc("G"c)
                 clearpicture()
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button37.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
 
@@ -640,7 +640,7 @@ Partial Public Class Form7
                 PictureBox1.Image = My.Resources.left5
 
             Case Asc(":"c)
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button54.BackColor = Color.FromArgb(130, 244, 107)
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.left5
@@ -651,7 +651,7 @@ Partial Public Class Form7
                 PictureBox1.Image = My.Resources.cs1
 
             Case Asc("-"c)
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button6.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.cs1
 
