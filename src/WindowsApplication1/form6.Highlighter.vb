@@ -660,8 +660,7 @@ Partial Public Class form6
                 PictureBox2.Image = My.Resources.cs2
 
             ' In the labels 33 to 58, the extra button is Button43 when the key's finger image is
-            ' in PictureBox1, and Button54 when it is in PictureBox2. Labels 34 and 39 are the
-            ' exceptions: they pair Button54 with a PictureBox1 image. Keep each body in step with
+            ' in PictureBox1, and Button54 when it is in PictureBox2. Keep each body in step with
             ' its partner 32 higher when changing a key or image.
             Case 33
                 clearpicture()
@@ -672,7 +671,7 @@ Partial Public Class form6
             Case 34
                 clearpicture()
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button49.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
             Case 35
@@ -712,7 +711,7 @@ Partial Public Class form6
                 clearpicture()
 
                 PictureBox1.Image = My.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button37.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.right5
 
@@ -914,7 +913,7 @@ Partial Public Class form6
                 PictureBox1.Image = My.Resources.left5
 
             Case 26
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button54.BackColor = Color.FromArgb(130, 244, 107)
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
 
@@ -925,7 +924,7 @@ Partial Public Class form6
 
                 PictureBox1.Image = My.Resources.cs1
             Case 13
-                PictureBox2.Image = My.Resources.right4
+                PictureBox2.Image = My.Resources.right5
                 Button6.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.cs1
 
