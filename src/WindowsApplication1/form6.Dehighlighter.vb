@@ -360,7 +360,7 @@ Partial Public Class form6
                 Button29.BackColor = Color.FromArgb(186, 208, 246)
             Case 34
                 blink2 = False
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button49.Font = New Font("Kruti Dev 011", 13, FontStyle.Bold)
                 Button49.Text = "  B    b"
                 Button49.BackColor = Color.FromArgb(186, 208, 246)
@@ -390,7 +390,7 @@ Partial Public Class form6
                 Button41.BackColor = Color.FromArgb(186, 208, 246)
             Case 39
                 blink2 = False
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button37.Font = New Font("Kruti Dev 011", 13, FontStyle.Bold)
                 Button37.Text = " G   g"
                 Button37.BackColor = Color.FromArgb(186, 208, 246)

@@ -332,7 +332,8 @@ Partial Public Class form6
             ' image (right1 or left1) and which gets the idle cs image. Suffix 1 appears only
             ' here, for the space character.
             Case 32
-                If ua = 121 Or ua = 89 Or ua = 86 Or ua = 73 Or ua = 79 Or ua = 80 Or ua = 72 Or ua = 74 Or ua = 75 Or ua = 76 Or ua = 78 Or ua = 77 Or ua = 117 Or ua = 105 Or ua = 111 Or ua = 112 Or ua = 104 Or ua = 106 Or ua = 107 Or ua = 108 Or ua = 110 Or ua = 109 Then
+                Dim p As Integer = If(i > 0, Asc(zt(i - 1)), 0)
+                If p = 121 Or p = 89 Or p = 86 Or p = 73 Or p = 79 Or p = 80 Or p = 72 Or p = 74 Or p = 75 Or p = 76 Or p = 78 Or p = 77 Or p = 117 Or p = 105 Or p = 111 Or p = 112 Or p = 104 Or p = 106 Or p = 107 Or p = 108 Or p = 110 Or p = 109 Then
                     PictureBox2.Image = My.Resources.Resources.right1
                     Button55.BackColor = Color.FromArgb(130, 244, 107)
                     PictureBox1.Image = My.Resources.Resources.cs1
@@ -352,7 +353,7 @@ Partial Public Class form6
                 PictureBox2.Image = My.Resources.Resources.right5
             Case 66
                 PictureBox1.Image = My.Resources.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button49.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.Resources.right5
             Case 67
@@ -377,7 +378,7 @@ Partial Public Class form6
                 PictureBox2.Image = My.Resources.Resources.right5
             Case 71
                 PictureBox1.Image = My.Resources.Resources.left2
-                Button54.BackColor = Color.FromArgb(130, 244, 107)
+                Button43.BackColor = Color.FromArgb(130, 244, 107)
                 Button37.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.Resources.right5
             Case 72
@@ -519,14 +520,14 @@ Partial Public Class form6
                 PictureBox2.Image = My.Resources.Resources.right5
                 Button54.BackColor = Color.FromArgb(130, 244, 107)
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
-                PictureBox1.Image = My.Resources.Resources.cs1
+                PictureBox1.Image = My.Resources.Resources.left5
             Case 59
                 PictureBox2.Image = My.Resources.Resources.right5
                 Button32.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.Resources.cs1
             ' 45 shares Button6 with 95, which adds Button54 for Shift.
             Case 45
-                PictureBox2.Image = My.Resources.Resources.right4
+                PictureBox2.Image = My.Resources.Resources.right5
                 Button6.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox1.Image = My.Resources.Resources.cs1
         End Select
