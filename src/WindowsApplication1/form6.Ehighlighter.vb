@@ -357,8 +357,8 @@ Partial Public Class form6
             ' keeps its value.
             Case 32
                 Button55.BackColor = Color.FromArgb(186, 208, 246)
-            ' Uppercase letters: A, C, D, E, F, Q, R, S, T, V, W, X and Z light Button43 as the
-            ' Shift button. B, G to P, U and Y light Button54. Each letter also lights the same
+            ' Uppercase letters: A to G, Q, R, S, T, V, W, X and Z light Button43 as the
+            ' Shift button. H to P, U and Y light Button54. Each letter also lights the same
             ' key button as its lowercase case above.
             Case 65
                 blink2 = False
@@ -368,7 +368,7 @@ Partial Public Class form6
                 Button29.BackColor = Color.FromArgb(186, 208, 246)
             Case 66
                 blink2 = False
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button49.Font = New Font("Kruti Dev 011", 13, FontStyle.Bold)
                 Button49.Text = "  B    b"
                 Button49.BackColor = Color.FromArgb(186, 208, 246)
@@ -398,7 +398,7 @@ Partial Public Class form6
                 Button41.BackColor = Color.FromArgb(186, 208, 246)
             Case 71
                 blink2 = False
-                Button54.BackColor = Color.FromArgb(186, 208, 246)
+                Button43.BackColor = Color.FromArgb(186, 208, 246)
                 Button37.Font = New Font("Kruti Dev 011", 13, FontStyle.Bold)
                 Button37.Text = " G   g"
                 Button37.BackColor = Color.FromArgb(186, 208, 246)
