@@ -1,4 +1,4 @@
-''' <summary>One test a job of issue 2, through the program's own forms.</summary>
+''' <summary>One test a job of the start form and Form1, through the program's own forms.</summary>
 Public Class Jobs
 
     ' A fresh start form, shown, as the program starts; English is the chooser's first choice.
