@@ -69,20 +69,20 @@ Partial Public Class Form2
         ' clearpicture runs before the character is read, so it happens even when the character
         ' matches no case or the index lookup then fails.
         clearpicture()
-        Dim word3 As Char
+        Dim letter As Char
         ' This takes a fresh copy of the whole text on every call, so edits to RichTextBox1
         ' between keystrokes are always seen. The cost grows with the text length.
         Dim letters As Char() = RichTextBox1.Text.ToCharArray()
         ' With i = 0, or with empty text, this index is out of range and throws
         ' IndexOutOfRangeException before any key is reset. With i = 1 it reads the first
         ' character.
-        word3 = letters(i - 1)
+        letter = letters(i - 1)
 
         ' The key is chosen from the character code minus 32, so each case is an ASCII code
         ' shifted down by 32. For example, 'a' is 97, giving 65, and 'A' is 65, giving 33. Codes
         ' below 32, such as a newline (10, giving -22), and anything past 126 match no case. Those
         ' characters leave every key as clearpicture left it, with no error.
-        Select Case Asc(word3) - 32
+        Select Case Asc(letter) - 32
             ' The shifted characters reset two keys, Button43 or Button54 plus the base key. The
             ' unshifted partner resets only the base key. For example, '{' (123, giving 91) resets
             ' Button54 and Button19, while '[' (91, giving 59) resets only Button19.

@@ -15,21 +15,21 @@ Partial Public Class Form2
     ''' </summary>
     Private Function nhighliter()
 
-        Dim mc As Char
-        Dim ss As Char()
+        Dim letter As Char
+        Dim letters As Char()
         ' ToCharArray copies the whole text on every call, even though only the one character at i
         ' is read.
-        ss = RichTextBox1.Text.ToCharArray()
+        letters = RichTextBox1.Text.ToCharArray()
         ' i must lie between 0 and the text length minus one. On an empty box, or once i reaches
         ' the end of the text, this indexing throws IndexOutOfRangeException, so the caller has to
         ' stop before going past the last character.
-        mc = ss(i)
+        letter = letters(i)
         ' Asc gives the character's code. Every printable ASCII code from 32 to 126 has exactly
         ' one case below, and Select Case takes the first match, so a second case for a code
         ' already listed would never run. Any other character, such as a line break, a tab or a
         ' non-ASCII letter, matches nothing and leaves every key colour and hand picture as it
         ' was.
-        Dim h As Integer = Asc(mc)
+        Dim h As Integer = Asc(letter)
 
 
         ' Shifted and unshifted characters on the same key light the same button. For example, '!'
@@ -328,7 +328,7 @@ Partial Public Class Form2
                 Button53.BackColor = Color.FromArgb(130, 244, 107)
                 PictureBox2.Image = My.Resources.cs2
             Case 32
-                Dim p As Integer = If(i > 0, Asc(ss(i - 1)), 0)
+                Dim p As Integer = If(i > 0, Asc(letters(i - 1)), 0)
                 If p = 121 Or p = 89 Or p = 86 Or p = 73 Or p = 79 Or p = 80 Or p = 72 Or p = 74 Or p = 75 Or p = 76 Or p = 78 Or p = 77 Or p = 117 Or p = 105 Or p = 111 Or p = 112 Or p = 104 Or p = 106 Or p = 107 Or p = 108 Or p = 110 Or p = 109 Then
                     PictureBox2.Image = My.Resources.right1
                     Button55.BackColor = Color.FromArgb(130, 244, 107)

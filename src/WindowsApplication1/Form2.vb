@@ -5,23 +5,23 @@ Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Lights the on-screen key for the character k(i) and sets both hand pictures to match. Keys
-    ''' on the right side set PictureBox2 to a right-hand image; keys on the left set PictureBox1 to
-    ''' a left-hand image. A character with no Case changes nothing.
+    ''' Lights the on-screen key for the character letters(i) and sets both hand pictures to match.
+    ''' Keys on the right side set PictureBox2 to a right-hand image; keys on the left set
+    ''' PictureBox1 to a left-hand image. A character with no Case changes nothing.
     ''' </summary>
     Private Function highlighter()
 
-        Dim filler As Char
+        Dim letter As Char
         ' ToCharArray copies the whole text on every call, so edits made after this line are not
         ' seen by this call.
-        Dim k As Char() = RichTextBox1.Text.ToCharArray
+        Dim letters As Char() = RichTextBox1.Text.ToCharArray
         ' This throws IndexOutOfRangeException unless 0 <= i < the text length, and so it always
         ' throws when RichTextBox1 is empty.
-        filler = k(i)
+        letter = letters(i)
         ' Asc returns the plain character code for ASCII characters, e.g. "a" gives 97. Characters
         ' outside ASCII go through the system ANSI code page and are not expected to match any
         ' Case below.
-        Dim a As Integer = Asc(filler)
+        Dim a As Integer = Asc(letter)
         ' In every Case one hand gets a numbered finger picture and the other gets cs1 (left) or
         ' cs2 (right). Codes with no Case, such as tab (9) or line feed (10), leave the previous
         ' highlight and pictures on screen.

@@ -59,8 +59,8 @@ Partial Public Class Form7
     Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
 
     ''' <summary>
-    ''' dehighlighter reads ch(i - 1), so i is a 1-based position in RichTextBox1.Text and must lie
-    ''' in 1..Text.Length. At its default of 0, or with empty text, the read throws
+    ''' dehighlighter reads letters(i - 1), so i is a 1-based position in RichTextBox1.Text and must
+    ''' lie in 1..Text.Length. At its default of 0, or with empty text, the read throws
     ''' IndexOutOfRangeException.
     ''' </summary>
     Dim i As Integer
@@ -73,16 +73,16 @@ Partial Public Class Form7
         ' This runs before the Select, so any colour it sets is overwritten by the highlight below
         ' and not the other way round.
         clearpicture()
-        Dim x As Char
+        Dim letter As Char
         ' The whole text is copied on every call. Only the single character at index i - 1 is
         ' used.
-        Dim ch() As Char = RichTextBox1.Text.ToCharArray
+        Dim letters() As Char = RichTextBox1.Text.ToCharArray
         ' Only this one character decides the highlight. Earlier characters play no part.
-        x = ch(i - 1)
+        letter = letters(i - 1)
         ' Asc minus 32 maps the printable ASCII range from space (32) to '~' (126) onto 0..94.
         ' Every value in 0..94 has a case below. Any other character (newline, tab, codes above
         ' 126) matches none, so no key is highlighted.
-        Select Case Asc(x) - 32
+        Select Case Asc(letter) - 32
             ' A case that sets Button43 or Button54 plus a second button is a shifted character.
             ' The second button is the key shared with its unshifted partner. For example, '{'
             ' (123 - 32 = 91) lights Button54 and Button19, and '[' (91 - 32 = 59) lights Button19

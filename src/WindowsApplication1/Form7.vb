@@ -9,18 +9,18 @@ Partial Public Class Form7
     ''' result is an Object.
     ''' </summary>
     Private Function highlighter()
-        Dim gocha As Char
+        Dim letter As Char
         ' ToCharArray allocates a copy of the whole text on every call, so the cost grows with the
         ' length of the exercise even though only one character is read.
-        Dim toArray() As Char = RichTextBox1.Text.ToCharArray
+        Dim letters() As Char = RichTextBox1.Text.ToCharArray
         ' The index must stay within 0 to Length - 1, or this throws IndexOutOfRangeException. An
         ' empty text has no valid position at all.
-        gocha = toArray(i)
+        letter = letters(i)
         ' Asc converts through the system ANSI code page. Every case label is an ASCII character,
         ' where that code equals the character's own value. Matching is case sensitive, so "a" and
         ' "A" are separate cases. A character with no case, such as a line break or a tab, leaves
         ' every key colour and picture as this method found them.
-        Select Case Asc(gocha)
+        Select Case Asc(letter)
             ' A shifted symbol lights its base key and a Shift button. For example, "{" lights
             ' Button54 and Button19, while "[" lights Button19 alone, because both are on one
             ' physical key. Shifted right-hand keys light Button54 and set PictureBox1 to left5.

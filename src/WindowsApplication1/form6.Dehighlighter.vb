@@ -9,18 +9,18 @@ Partial Public Class form6
     ''' return type is Object.
     ''' </summary>
     Private Function dehighlighter()
-        Dim k2 As Char
+        Dim letter As Char
         ' ToCharArray takes a fresh copy of the whole text on each call, so the index below counts
         ' from the start of the text as it is now.
-        Dim s22() As Char = RichTextBox1.Text.ToCharArray
+        Dim letters() As Char = RichTextBox1.Text.ToCharArray
         ' i must be between 1 and the text length. i = 1 reads the first character. With i = 0, an
         ' empty box or i past the end, the array index throws IndexOutOfRangeException.
-        k2 = s22(i - 1)
+        letter = letters(i - 1)
         ' Asc minus 32 makes space 0 and printable ASCII 1 to 94. For example, 'a' (97) gives 65
         ' and '{' (123) gives 91. Control characters such as a line break (10 gives -22) are
         ' negative and match no case. Select Case runs only the first matching case, so every case
         ' value must stay unique or later branches become unreachable.
-        Select Case Asc(k2) - 32
+        Select Case Asc(letter) - 32
             ' '{' (123) gives 91. Shifted characters also restore a Shift button (Button54 or
             ' Button43, fixed per case). The unshifted '[' at 59 resets only Button19 and leaves
             ' Shift alone.

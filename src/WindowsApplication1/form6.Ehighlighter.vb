@@ -10,18 +10,18 @@ Partial Public Class form6
     ''' is 0 on every path, including when no case matches.
     ''' </summary>
     Private Function ehighlighter()
-        Dim z() As Char
-        Dim pos As Char
-        z = RichTextBox1.Text.ToCharArray
+        Dim letters() As Char
+        Dim letter As Char
+        letters = RichTextBox1.Text.ToCharArray
         ' i + 1 must be less than the length of RichTextBox1.Text. At the last character, or on
         ' empty text, the index is out of range and IndexOutOfRangeException is thrown before any
         ' key is lit. Only the one character after position i is examined.
-        pos = z(i + 1)
+        letter = letters(i + 1)
         ' For characters below 128, Asc gives the plain ASCII code, so the cases below read
         ' directly as characters: 123 is '{', 65 is 'A' and 32 is space. For codes above 127, Asc
         ' goes through the system ANSI code page, so whether a given character reaches those cases
         ' depends on that code page.
-        Dim ua As Integer = Asc(pos)
+        Dim ua As Integer = Asc(letter)
 
 
         ' Every printable ASCII code from 32 to 126 has its own case. A character and its shifted

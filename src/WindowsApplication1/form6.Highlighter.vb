@@ -10,11 +10,11 @@ Partial Public Class form6
     ''' </summary>
     Private Function highlighter()
         Dim letter As Char
-        ' ToCharArray copies the whole text on every call, but only arrv(i) is read.
-        Dim arrv As Char() = RichTextBox1.Text.ToCharArray()
+        ' ToCharArray copies the whole text on every call, but only letters(i) is read.
+        Dim letters As Char() = RichTextBox1.Text.ToCharArray()
         ' i must be a valid index into RichTextBox1.Text. An empty text or an i at or past the end
         ' throws IndexOutOfRangeException here, before anything on the form changes.
-        letter = arrv(i)
+        letter = letters(i)
         ' Asc returns the character's code in the system ANSI code page, so the values reaching
         ' the Alt-code branches depend on that code page. The printable ASCII range 32 to 126 is
         ' the same on any code page.

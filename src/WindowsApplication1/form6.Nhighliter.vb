@@ -9,18 +9,18 @@ Partial Public Class form6
     ''' always 0.
     ''' </summary>
     Private Function nhighliter()
-        Dim die As Char
+        Dim letter As Char
         Dim ua As Integer
         ' ToCharArray copies the whole text on every call, so each call costs time in proportion
         ' to the text length, not just one character.
-        Dim zt() As Char = RichTextBox1.Text.ToCharArray
+        Dim letters() As Char = RichTextBox1.Text.ToCharArray
         ' The field i has to be between 0 and Length - 1. If the text is empty or i is past the
         ' end, this throws IndexOutOfRangeException before any control is touched.
-        die = zt(i)
+        letter = letters(i)
         ' Asc maps the character through the system's ANSI code page, not Unicode. The case values
         ' below are therefore code page values, and the same character can give a different number
         ' on a machine with another code page.
-        ua = Asc(die)
+        ua = Asc(letter)
         ' There is no Case Else. A character whose value is not listed, such as a line break,
         ' changes nothing, and the highlights from the previous call stay on screen. The first
         ' matching Case wins, so a value must not appear in two lists.
@@ -332,7 +332,7 @@ Partial Public Class form6
             ' image (right1 or left1) and which gets the idle cs image. Suffix 1 appears only
             ' here, for the space character.
             Case 32
-                Dim p As Integer = If(i > 0, Asc(zt(i - 1)), 0)
+                Dim p As Integer = If(i > 0, Asc(letters(i - 1)), 0)
                 If p = 121 Or p = 89 Or p = 86 Or p = 73 Or p = 79 Or p = 80 Or p = 72 Or p = 74 Or p = 75 Or p = 76 Or p = 78 Or p = 77 Or p = 117 Or p = 105 Or p = 111 Or p = 112 Or p = 104 Or p = 106 Or p = 107 Or p = 108 Or p = 110 Or p = 109 Then
                     PictureBox2.Image = My.Resources.Resources.right1
                     Button55.BackColor = Color.FromArgb(130, 244, 107)
