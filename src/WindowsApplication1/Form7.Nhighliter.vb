@@ -8,17 +8,16 @@ Partial Public Class Form7
     ''' character with no case below leaves the buttons and pictures as they were.
     ''' </summary>
     Private Function nhighliter() As Object
-        Dim charact As Char
+        Dim letter As Char
         ' ToCharArray copies the whole text on every call, so each call costs time in proportion
         ' to the lesson length.
-        Dim chararray As Char() = RichTextBox1.Text.ToCharArray()
+        Dim letters As Char() = RichTextBox1.Text.ToCharArray()
         ' i must lie between 0 and Length - 1. On empty text, or once i reaches the end of the
         ' text, this index throws IndexOutOfRangeException.
-        charact = chararray(i)
+        letter = letters(i)
         ' For the characters handled here, Asc gives the ASCII code. For example, 'A' gives 65 and
         ' 'a' gives 97.
-        Dim asciiCode As Integer = Asc(charact)
-        Dim ua As Integer = asciiCode
+        Dim ua As Integer = Asc(letter)
         ' Select Case runs only the first matching case. Each code appears once now, so a
         ' duplicate added later would never run. Line breaks, tabs and any other unlisted code
         ' match nothing.
@@ -335,7 +334,7 @@ Partial Public Class Form7
 
             ' Space lights Button55 and shows a thumb picture, left1 or right1.
             Case 32
-                Dim p As Integer = If(i > 0, Asc(chararray(i - 1)), 0)
+                Dim p As Integer = If(i > 0, Asc(letters(i - 1)), 0)
                 If p = 121 Or p = 89 Or p = 86 Or p = 73 Or p = 79 Or p = 80 Or p = 72 Or p = 74 Or p = 75 Or p = 76 Or p = 78 Or p = 77 Or p = 117 Or p = 105 Or p = 111 Or p = 112 Or p = 104 Or p = 106 Or p = 107 Or p = 108 Or p = 110 Or p = 109 Then
                     PictureBox2.Image = My.Resources.right1
                     Button55.BackColor = Color.FromArgb(130, 244, 107)
