@@ -22,16 +22,10 @@ Partial Public Class form6
         CheckForIllegalCrossThreadCalls = False
         RichTextBox1.Font = New Font("Kruti Dev 010", 20)
         TextBox1.Visible = False
-        Dim a() As Char
-        Dim s As String
         ' TextBox1 holds the lesson's resource name on entry, and its text is then replaced by the
         ' lesson itself.
-        s = TextBox1.Text
-        TextBox1.Text = CStr(My.Resources.ResourceManager.GetObject(s))
-        Dim d As String
-        d = TextBox1.Text
-        a = d
-        RichTextBox1.Text = d
+        TextBox1.Text = CStr(My.Resources.ResourceManager.GetObject(TextBox1.Text))
+        RichTextBox1.Text = TextBox1.Text
         ' i is still zero here, so the first character is marked as the one to type next.
         RichTextBox1.Select(i, 1)
         RichTextBox1.SelectionBackColor = Color.Pink
