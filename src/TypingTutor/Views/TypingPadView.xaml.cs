@@ -148,6 +148,10 @@ namespace TypingTutor.Views
 
         private void Open(string fileName)
         {
+            if (!CheckChanges())
+            {
+                return;
+            }
             _filePath = fileName;
             headerTextBox.Text = _filePath;
             // StreamReader picks up UTF-8 or UTF-16 from a byte order mark and otherwise reads
@@ -156,6 +160,7 @@ namespace TypingTutor.Views
             {
                 typeTextBox.Text = streamReader.ReadToEnd();
             }
+            _isChanged = false;
         }
 
         private void Save()
@@ -193,6 +198,7 @@ namespace TypingTutor.Views
             // File.WriteAllText writes UTF-8 without a byte order mark, which StreamReader in Open
             // reads back by default.
             File.WriteAllText(filePath, typeTextBox.Text);
+            _isChanged = false;
         }
 
         private void Cut()
@@ -366,7 +372,7 @@ namespace TypingTutor.Views
                 // spaces Indent adds.
                 for (int j = 0; j < 5; j++)
                 {
-                    if (typeTextBox.SelectedText[0] == ' ' || typeTextBox.SelectedText[0] == '\t')
+                    if (typeTextBox.SelectedText.StartsWith(" ") || typeTextBox.SelectedText.StartsWith("\t"))
                     {
                         typeTextBox.SelectedText = typeTextBox.SelectedText.Substring(1);
                     }
@@ -584,7 +590,7 @@ namespace TypingTutor.Views
                     }
                     else
                     {
-                        typeTextBox.SelectionStart = 0;
+                        typeTextBox.SelectionStart = selStart;
                         typeTextBox.SelectionLength = findString.Length;
                         _findRepeat = false;
                         return;
@@ -616,7 +622,7 @@ namespace TypingTutor.Views
                             MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
                             if (res == MessageResults.Yes)
                             {
-                                typeTextBox.SelectionStart = 0;
+                                typeTextBox.SelectionStart = typeTextBox.Text.Length;
                                 typeTextBox.SelectionLength = 0;
                                 _findRepeat = true;
                                 FindNext(findString, down, regularExp, wholeWord, matchCase);
@@ -712,7 +718,7 @@ namespace TypingTutor.Views
                             _findRepeat = false;
                             return;
                         }
-                        typeTextBox.SelectionStart = 0;
+                        typeTextBox.SelectionStart = selStart;
                         typeTextBox.SelectionLength = findString.Length;
                         ReplaceText(typeTextBox.SelectionStart, typeTextBox.SelectionLength, replaceString);
                     }
@@ -738,7 +744,7 @@ namespace TypingTutor.Views
                             _findRepeat = false;
                             return;
                         }
-                        typeTextBox.SelectionStart = 0;
+                        typeTextBox.SelectionStart = selStart;
                         typeTextBox.SelectionLength = findString.Length;
                         ReplaceText(typeTextBox.SelectionStart, typeTextBox.SelectionLength, replaceString);
                     }
@@ -771,7 +777,7 @@ namespace TypingTutor.Views
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
                                 if (res == MessageResults.Yes)
                                 {
-                                    typeTextBox.Select(0, 0);
+                                    typeTextBox.Select(typeTextBox.Text.Length, 0);
                                     _findRepeat = true;
                                     Replace(findString, replaceString, down, regularExp, wholeWord, matchCase);
                                     return;
@@ -797,7 +803,7 @@ namespace TypingTutor.Views
                                 MessageResults res = MessageView.Show(this, _searchEndOfFileMsg, MessageTypes.Question);
                                 if (res == MessageResults.Yes)
                                 {
-                                    typeTextBox.Select(0, 0);
+                                    typeTextBox.Select(typeTextBox.Text.Length, 0);
                                     _findRepeat = true;
                                     Replace(findString, replaceString, down, regularExp, wholeWord, matchCase);
                                     return;
@@ -1047,8 +1053,14 @@ namespace TypingTutor.Views
         {
             try
             {
-                // Settings are saved before the bindings and owner are released; any failure is
-                // swallowed so closing always proceeds.
+                // Cancel on the save question keeps the window open. Otherwise settings are saved
+                // before the bindings and owner are released; any failure is swallowed so closing
+                // proceeds.
+                if (!CheckChanges())
+                {
+                    e.Cancel = true;
+                    return;
+                }
                 SaveProperties();
                 if (this != null)
                 {
